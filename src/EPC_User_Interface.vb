@@ -415,8 +415,8 @@ Public Class EPC_User_Interface
         If ReceivedData4 < 8 Then
             Harmonics_Detection_Possible = 1
             GUI_Harmonics_Detection_Enable = ReceivedData4 And 1
-            GUI_BNC_Output_Enable = ReceivedData4 And 2
-            GUI_Harmonics_Selection234 = ReceivedData4 And 4
+            GUI_BNC_Output_Enable = (ReceivedData4 >> 1) And 1
+            GUI_Harmonics_Selection234 = (ReceivedData4 >> 2) And 1
 
             ReadRegister(RegHarmonicsExtWeight0, ReceivedData4)
             GUI_Harmonics_Ext_Weight0 = ReceivedData4
@@ -1514,7 +1514,7 @@ Public Class EPC_User_Interface
     ''' </summary>
     Public Function WriteRegisterLAN(ByVal RegAddr, ByVal RegData) As Integer
         Dim ReceivedBytes(1023) As Byte
-        Dim CommandBytes() As Byte = New Byte() {87, RegAddr >> 8, RegAddr Mod 256, RegData >> 8, RegData Mod 256}
+        Dim CommandBytes() As Byte = New Byte() {87, RegAddr >> 8, RegAddr Mod 256, CInt(RegData) >> 8, RegData Mod 256}
         TcPSocket.Send(CommandBytes)
         Return 1
     End Function

@@ -1,0 +1,3 @@
+Public Class HistogramSettingsForm
+
+End Class

@@ -1,0 +1,3 @@
+Public Class ProgressFormX
+
+End Class
