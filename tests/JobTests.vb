@@ -37,10 +37,18 @@ Public Class JobTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub UsbConnect_ShowsTheIdentity()
-        Dim Main As EPC_User_Interface = Connected(False, Afresh:=True)
+    Private Shared Sub ShowsTheIdentity(ByVal Main As EPC_User_Interface)
         Assert.Equal({Unit.Description, "S/N 00042", "Firmware Version: 1.0.6.1"}, OnUi(Function() {Main.LabelModuleType.Text, Main.LabelSerialNumber.Text, Main.LabelFirmwareVersion.Text}))
+    End Sub
+
+    <Fact>
+    Public Sub UsbConnect_ThePickedDeviceShowsTheIdentity()
+        Dim Main As EPC_User_Interface = Connected(True)
+        OnUi(Sub() Main.RadioButtonUsbDevice.Checked = True)
+        Assert.True(Until(Function() Not Main.Timer1.Enabled))
+        OnUi(Sub() Main.ComPortsBox.SelectedIndex = 1)
+        Assert.True(Until(Function() Main.LabelStatus.Text = "Status: Connected" AndAlso Main.USBDescriptor.Text = Unit.Description))
+        ShowsTheIdentity(Main)
         Assert.False(GALREVIO.My.MySettings.Default.LastConnectedByLAN)
     End Sub
 
@@ -48,7 +56,7 @@ Public Class JobTests
     Public Sub LanConnect_ShowsTheIdentityAndSavesTheLink()
         OnUi(Sub() GALREVIO.My.MySettings.Default.LastIpAddress = "")
         Dim Main As EPC_User_Interface = Connected(True, Afresh:=True)
-        Assert.Equal({Unit.Description, "S/N 00042", "Firmware Version: 1.0.6.1"}, OnUi(Function() {Main.LabelModuleType.Text, Main.LabelSerialNumber.Text, Main.LabelFirmwareVersion.Text}))
+        ShowsTheIdentity(Main)
         Assert.True(GALREVIO.My.MySettings.Default.LastConnectedByLAN)
         Assert.Equal("127.0.0.1", GALREVIO.My.MySettings.Default.LastIpAddress)
     End Sub

@@ -9,6 +9,8 @@ Public Class RuleTests
     <Fact>
     Public Sub ControlSettings_AUnitValueOutOfRangeIsShownAndWrittenBackClamped()
         Dim Main As EPC_User_Interface = Connected(False)
+        Unit.Write(34, 200)
+        Assert.True(Until(Function() Main.NumericUpDownControlGain.Value = 200))
         Unit.Write(34, 5)
         Assert.True(Until(Function() Main.NumericUpDownControlGain.Value = 10 AndAlso Unit.Read(34) = 10))
     End Sub

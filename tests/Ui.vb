@@ -21,7 +21,7 @@ Public Module Ui
         Dim Ready As New ManualResetEvent(False)
         Dim Loop_ As New Thread(Sub()
                                     Made = New Control()
-                                    Made.Handle.ToString()
+                                    Made.CreateControl()
                                     Ready.Set()
                                     Application.Run()
                                 End Sub) With {.IsBackground = True}
@@ -80,7 +80,7 @@ Public Module Ui
     ''' <summary>
     ''' The main window, connected to the unit. Unless it is already connected over that link, the
     ''' window is closed (Disconnect, Close) and opened again as the program starts it, with the last
-    ''' link type in the settings: over USB the one device is picked by itself; over LAN, Connect.
+    ''' link type in the settings: over USB the one device is picked by itself; over LAN, the address and Connect.
     ''' </summary>
     Public Function Connected(ByVal ByLan As Boolean, Optional ByVal Afresh As Boolean = False) As EPC_User_Interface
         Dim Main As EPC_User_Interface = OnUi(Function() GALREVIO.My.MyProject.Forms.EPC_User_Interface)
@@ -93,11 +93,15 @@ Public Module Ui
         End If
         Main = OnUi(Function()
                         GALREVIO.My.MySettings.Default.LastConnectedByLAN = ByLan
-                        GALREVIO.My.MySettings.Default.LastIpAddress = "127.0.0.1"
                         GALREVIO.My.MyProject.Forms.EPC_User_Interface.Show()
                         Return GALREVIO.My.MyProject.Forms.EPC_User_Interface
                     End Function)
-        If ByLan Then OnUi(Sub() Main.ButtonLanDeviceConnect.PerformClick())
+        If ByLan Then
+            OnUi(Sub()
+                     Main.TextBoxLanDevice.Text = "127.0.0.1"
+                     Main.ButtonLanDeviceConnect.PerformClick()
+                 End Sub)
+        End If
         Assert.True(Until(Function() Main.LabelStatus.Text = "Status: Connected" AndAlso Main.USBDescriptor.Text = Link AndAlso Main.LabelModuleType.Text = Unit.Description))
         Return Main
     End Function
