@@ -6,9 +6,9 @@ Imports GALREVIO
 ''' </summary>
 Public Class JobTests
 
-    Private Shared Function Fresh(ByVal LastConnectedByLAN As Boolean) As EPC_User_Interface
+    Private Shared Function Fresh() As EPC_User_Interface
         Return OnUi(Function()
-                        GALREVIO.My.MySettings.Default.LastConnectedByLAN = LastConnectedByLAN
+                        GALREVIO.My.MySettings.Default.LastConnectedByLAN = True
                         GALREVIO.My.MySettings.Default.LastIpAddress = "127.0.0.1"
                         Dim Window As New EPC_User_Interface()
                         Window.Show()
@@ -18,7 +18,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub Start_ListsTheUnitAndBringsBackTheLastLink()
-        Dim Window As EPC_User_Interface = Fresh(True)
+        Dim Window As EPC_User_Interface = Fresh()
         Assert.Equal({"Please select device...", Unit.Description}, OnUi(Function() Window.ComPortsBox.Items.Cast(Of String)().ToArray()))
         Assert.True(OnUi(Function() Window.RadioButtonLanDevice.Checked AndAlso Window.TextBoxLanDevice.Text = "127.0.0.1"))
         Assert.True(OnUi(Function() Window.Icon IsNot Nothing AndAlso Window.PictureBox1.Image IsNot Nothing))
@@ -29,7 +29,7 @@ Public Class JobTests
     Public Sub Start_WithNoUnitReachable_ListsOnlyThePlaceholder()
         Environment.SetEnvironmentVariable("EPC_USB_UNIT", "127.0.0.1:9")
         Try
-            Dim Window As EPC_User_Interface = Fresh(True)
+            Dim Window As EPC_User_Interface = Fresh()
             Assert.Equal({"Please select device..."}, OnUi(Function() Window.ComPortsBox.Items.Cast(Of String)().ToArray()))
             OnUi(Sub() Window.Close())
         Finally

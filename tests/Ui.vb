@@ -80,12 +80,14 @@ Public Module Ui
     ''' <summary>
     ''' The main window, connected to the unit. Unless it is already connected over that link, the
     ''' window is closed (Disconnect, Close) and opened again as the program starts it, with the last
-    ''' link type in the settings: over USB the one device is picked by itself; over LAN, the address and Connect.
+    ''' link type in the settings: over USB the one device is picked by itself; over LAN, the address
+    ''' and Connect.
     ''' </summary>
     Public Function Connected(ByVal ByLan As Boolean, Optional ByVal Afresh As Boolean = False) As EPC_User_Interface
         Dim Main As EPC_User_Interface = OnUi(Function() GALREVIO.My.MyProject.Forms.EPC_User_Interface)
         Dim Link As String = If(ByLan, "Network device", Unit.Description)
-        If Not Afresh AndAlso OnUi(Function() Main.LabelStatus.Text = "Status: Connected" AndAlso Main.USBDescriptor.Text = Link) Then Return Main
+        Dim Up As Func(Of Boolean) = Function() Main.LabelStatus.Text = "Status: Connected" AndAlso Main.USBDescriptor.Text = Link AndAlso Main.LabelModuleType.Text = Unit.Description
+        If Not Afresh AndAlso OnUi(Up) Then Return Main
         If OnUi(Function() Main.Visible) Then
             OnUi(Sub() Main.DisconnectToolStripMenuItem.PerformClick())
             Assert.True(Until(Function() Not Main.Timer1.Enabled))
@@ -102,7 +104,7 @@ Public Module Ui
                      Main.ButtonLanDeviceConnect.PerformClick()
                  End Sub)
         End If
-        Assert.True(Until(Function() Main.LabelStatus.Text = "Status: Connected" AndAlso Main.USBDescriptor.Text = Link AndAlso Main.LabelModuleType.Text = Unit.Description))
+        Assert.True(Until(Up))
         Return Main
     End Function
 End Module
