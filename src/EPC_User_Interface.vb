@@ -541,6 +541,7 @@ Public Class EPC_User_Interface
     ''' Choosing LAN drops USB via the placeholder, and leaving LAN closes the socket.
     ''' </summary>
     Private Sub RadioButtonLanDevice_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButtonLanDevice.CheckedChanged
+        ButtonLanDeviceConnect.Enabled = RadioButtonLanDevice.Checked
         If RadioButtonLanDevice.Checked Then
             TextBoxLanDevice.Enabled = True
 
@@ -1042,7 +1043,7 @@ Public Class EPC_User_Interface
         If HarmonicsDetectionFormStatus = 1 Then
             If Bessel_Feedback_Sample < 32768 Then
                 TickString = " %"
-                HarmonicsDetectionForm.IntensPanel.Width = (((Bessel_Feedback_Sample) / 32768) * 540)
+                HarmonicsDetectionForm.IntensBarPanel.Width = (((Bessel_Feedback_Sample) / 32768) * 540)
                 TickString = TickString.Insert(0, Format((CDbl(Bessel_Feedback_Sample) / 32768) * 100, "000.0"))
                 HarmonicsDetectionForm.LabelHarmonicsFeedbackSignalPercentage.Text = TickString
             End If

@@ -14,12 +14,15 @@ Public Class LanSettingsForm
     End Sub
 
     ''' <summary>
-    ''' The next poll writes the stored values to registers 331..339.
+    ''' The next poll writes the stored values to registers 331..339. An address that does not parse
+    ''' leaves the form open and stores nothing.
     ''' </summary>
     Private Sub OK_Button_Click(sender As System.Object, e As System.EventArgs) Handles OK_Button.Click
+        Dim IP As Net.IPAddress = Nothing, Gateway As Net.IPAddress = Nothing
+        If Not Net.IPAddress.TryParse(TextBoxIP.Text, IP) OrElse Not Net.IPAddress.TryParse(TextBoxGateway.Text, Gateway) Then Return
         With EPC_User_Interface.LANSettings
-            .IP_Addr = Net.IPAddress.Parse(TextBoxIP.Text).GetAddressBytes()
-            .Gateway = Net.IPAddress.Parse(TextBoxGateway.Text).GetAddressBytes()
+            .IP_Addr = IP.GetAddressBytes()
+            .Gateway = Gateway.GetAddressBytes()
             .Subnetmaskindex = NumericUpDownSubnetIndex.Value
         End With
         EPC_User_Interface.WriteLANSettings = True

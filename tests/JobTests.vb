@@ -188,7 +188,7 @@ Public Class JobTests
         Unit.Write(&H7C, 16384)
         Unit.Write(&H7D, 8192)
         Unit.Write(&H7E, 32768)
-        Assert.True(Until(Function() Harmonics.LabelHarmonicsFeedbackSignalPercentage.Text = "050.0 %" AndAlso
+        Assert.True(Until(Function() Harmonics.LabelHarmonicsFeedbackSignalPercentage.Text = "050.0 %" AndAlso Harmonics.IntensBarPanel.Width = 270 AndAlso
                               {Harmonics.Label_Prelest1.Text, Harmonics.Label_Prelest2.Text, Harmonics.Label_Prelest3.Text}.SequenceEqual({"0.500", "0.250", "1.000"})))
         OnUi(Sub() Harmonics.Button_Harmonics_Close.PerformClick())
     End Sub
@@ -199,6 +199,12 @@ Public Class JobTests
         OnUi(Sub() Main.EditLANSettingsToolStripMenuItem.PerformClick())
         Dim Lan As LanSettingsForm = OnUi(Function() GALREVIO.My.MyProject.Forms.LanSettingsForm)
         Assert.Equal({"127.0.0.1", "127.0.0.1", "8", "MAC: 02-00-00-12-34-56"}, OnUi(Function() {Lan.TextBoxIP.Text, Lan.TextBoxGateway.Text, Lan.NumericUpDownSubnetIndex.Value.ToString(), Lan.LabelMAC.Text}))
+        OnUi(Sub()
+                 Lan.TextBoxIP.Text = ""
+                 Lan.OK_Button.PerformClick()
+             End Sub)
+        Assert.True(OnUi(Function() Lan.Visible AndAlso Not Main.WriteLANSettings))
+        Assert.Equal({127, 0, 0, 1, 127, 0, 0, 1, 8}, Enumerable.Range(331, 9).Select(AddressOf Unit.Read))
         OnUi(Sub()
                  Lan.TextBoxIP.Text = "127.0.0.2"
                  Lan.TextBoxGateway.Text = "127.0.0.3"
@@ -220,9 +226,11 @@ Public Class JobTests
 
     <Fact>
     Public Sub DisconnectAndClose_DropTheLinkAndStopThePoll()
-        Dim Main As EPC_User_Interface = Connected(True)
+        Dim Main As EPC_User_Interface = Connected(False)
         OnUi(Sub() Main.DisconnectToolStripMenuItem.PerformClick())
         Assert.True(Until(Function() Main.LabelStatus.Text = "Status: Not Connected" AndAlso Main.LabelModuleType.Text = "" AndAlso Main.USBDescriptor.Text = "" AndAlso Not Main.Timer1.Enabled))
+        OnUi(Sub() Main.RadioButtonLanDevice.Checked = True)
+        Assert.True(OnUi(Function() Main.ButtonLanDeviceConnect.Enabled))
         OnUi(Sub() Main.CloseButton.PerformClick())
         Assert.True(OnUi(Function() Main.IsDisposed))
     End Sub
