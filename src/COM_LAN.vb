@@ -182,7 +182,7 @@ Public Class COM_LAN
       RegData(i - 1) = readdata((i - 1) * 2) * 256 + readdata((i - 1) * 2 + 1)
     Next
 
-    Return ReadRegister
+    Return bytesRec
   End Function
 
   'read register burst, i.e. sequence of registers
@@ -198,7 +198,8 @@ Public Class COM_LAN
       Dim bytesRec As Integer = 0
       Dim trys As Integer = 0
       ' Up to 1000 attempts per pass and up to 11 passes. Each attempt rewrites start, count and
-      ' FIFO select, then polls about 2 s (2000 × 1 ms) for the whole burst.
+      ' FIFO select, then polls about 2 s (2000 × 1 ms) for the whole burst. An attempt that gets
+      ' no byte at all ends the pass.
       While (bytesRec < BurstCntByte And trys < 1000)
 
         ' Bytes left over from earlier traffic are drained so they are not taken as part of this
@@ -226,11 +227,12 @@ Public Class COM_LAN
           trycnt += 1
           System.Threading.Thread.Sleep(1)
         End While
+        If Dev.lanDev.Available = 0 Then Exit While
 
         If Dev.lanDev.Available >= BurstCntByte Then
           bytesRec = Dev.lanDev.Receive(readdata)
           For i = 0 To RegStop - RegStart
-            BurstArr(i) = readdata(i) + readdata(i + 1) * 256
+            BurstArr(i) = readdata(2 * i) + readdata(2 * i + 1) * 256
           Next
 
           Res = 1
@@ -290,6 +292,7 @@ Public Class COM_LAN
           trycnt += 1
           System.Threading.Thread.Sleep(1)
         End While
+        If Dev.lanDev.Available = 0 Then Exit While
 
         If Dev.lanDev.Available >= BurstCntByte Then
           bytesRec = Dev.lanDev.Receive(readdata)
@@ -325,7 +328,7 @@ Public Class COM_LAN
   Public Function ReadRegisterHS(ByRef Dev As EPC_User_Interface.DeviceParams, ByVal StartAddr As UInt32, ByVal NumAddr As UInt16, ByRef BurstArr() As UInt16) As Integer
     ' Reads in chunks of at most 2048 packets. Each packet is 8 bytes and becomes four big-endian
     ' 16-bit words, so BurstArr needs 4 * NumAddr elements. 2048 * 8 = 16384 bytes, the size of
-    ' ResArr. The returned Res reflects only the last chunk.
+    ' ResArr. A chunk that fails ends the read with its result.
     Dim Res As Integer = -2
 
     Dim PacketsinThisSequence As Integer
@@ -344,6 +347,7 @@ Public Class COM_LAN
         BurstArr(4 * SeqStart + 4 * i + 2) = ResArr(8 * i + 4) * 256 + ResArr(8 * i + 5)
         BurstArr(4 * SeqStart + 4 * i + 3) = ResArr(8 * i + 6) * 256 + ResArr(8 * i + 7)
       Next
+      If Res <> 1 Then Exit While
       SeqStart += PacketsinThisSequence
     End While
 
@@ -391,6 +395,7 @@ Public Class COM_LAN
         System.Threading.Thread.Sleep(1)
       End While
 
+      recBuffLen = 0
       If Dev.lanDev.Available > 0 Then
         recBuffLen = Dev.lanDev.Receive(ResTemp)
         Res1 = 1
@@ -401,6 +406,7 @@ Public Class COM_LAN
 
     End While
 
+    If total < PacketsinthisSequence * 8 Then Res1 = -1
     Return Res1
   End Function
 

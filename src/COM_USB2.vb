@@ -274,6 +274,8 @@ Public Class COM_USB2
 
 
             Dim notUsed As UInt32 = 0
+            ' Bytes left from an earlier reply are purged first, so they are not taken as this one.
+            Dev.ft2Dev.Purge(FTD2XX_NET.FTDI.FT_PURGE.FT_PURGE_RX Or FTD2XX_NET.FTDI.FT_PURGE.FT_PURGE_TX)
             ftStatus = Dev.ft2Dev.Write(Txbuffer, 2 * NrOfReg + 2, NOB)
             If ftStatus = FT_OK Then
                 Dim j As Integer = 0
@@ -297,9 +299,9 @@ Public Class COM_USB2
                 ftStatus = Dev.ft2Dev.Read(rx_str, notUsed, NOBytesRxed)
             End If
 
-            For i As Int32 = 0 To notUsed / 2 - 1
-                ' The reply is 2 bytes per register, low byte first. RegData needs one entry per
-                ' received byte pair, which can exceed NrOfReg if extra bytes were waiting.
+            For i As Int32 = 0 To Math.Min(notUsed / 2, NrOfReg) - 1
+                ' The reply is 2 bytes per register, low byte first. Byte pairs past NrOfReg are
+                ' not copied.
                 RegData(i) = rx_str(2 * i) + rx_str(2 * i + 1) * 256
             Next i
 
@@ -391,7 +393,7 @@ Public Class COM_USB2
                     ' If fewer than 2 bytes arrived after up to 101 polls with 1 ms sleeps, the
                     ' burst stops waiting.
                     If notUsed < NOBytesExpected Then cancel = True
-                    Do
+                    Do While notUsed >= NOBytesExpected
                         ' Only whole 2-byte words are read. An odd byte stays in the driver buffer
                         ' for the next pass.
                         Dim temp As Int32 = Math.Floor(notUsed / NOBytesExpected)
@@ -412,7 +414,7 @@ Public Class COM_USB2
                         Else
                             notUsed = 0
                         End If
-                    Loop While notUsed >= NOBytesExpected
+                    Loop
                 End While
             End If
 
@@ -487,10 +489,10 @@ Public Class COM_USB2
                         BytesRead = BytesRead + NOBytesAvailable
                     End If
                 End If
-                loop_counter2 = loop_counter2 + 1
+                If BytesRead < BytesPerReadOutRowMax Then loop_counter2 = loop_counter2 + 1
             Loop
             ' loop_counter2 is declared outside the retry loop, so all retries in one call share
-            ' its 10 attempts. Once they are spent the frame is logged and FT_OTHER_ERROR is
+            ' its 10 failed attempts. Once they are spent the frame is logged and FT_OTHER_ERROR is
             ' returned.
             If loop_counter2 >= 10 Then
                 EPC_User_Interface.AddToLogFile(EPC_User_Interface.LOGFILE_FULLPATHNAME, vbCr & Date.Now.ToString("yyyy/MM/dd HH:mm:ss") & vbCr)
@@ -561,24 +563,31 @@ Public Class COM_USB2
                 ' The start address is split into 16-bit halves: 0x00012345 puts 0x2345 in 617 and
                 ' 0x0001 in 618.
                 STARTaddrLSB = StartAddr Mod 65536
-                ' Each value is written and read back until the device echoes it. This loop has no
-                ' attempt limit.
+                ' Each value is written and read back until the device echoes it. One that is not
+                ' echoed when a write fails, or after 10 tries in all for the three, fails this pass.
+                Dim echoTries As Integer = 0
                 Do
                     ftStatus = WriteRegister(Dev, 617, STARTaddrLSB)
                     ReadRegister(Dev, 617, NumOfAddrLSB)
-                Loop Until NumOfAddrLSB = STARTaddrLSB
+                    echoTries += 1
+                Loop Until NumOfAddrLSB = STARTaddrLSB Or ftStatus <> FT_OK Or echoTries >= 10
+                If NumOfAddrLSB <> STARTaddrLSB Then ftStatus = FT_OTHER_ERROR : Exit Do
 
                 NumOfAddrLSB = 0
                 STARTaddrMSB = StartAddr >> 16
                 Do
                     ftStatus = WriteRegister(Dev, 618, STARTaddrMSB)
                     ReadRegister(Dev, 618, NumOfAddrLSB)
-                Loop Until NumOfAddrLSB = STARTaddrMSB
+                    echoTries += 1
+                Loop Until NumOfAddrLSB = STARTaddrMSB Or ftStatus <> FT_OK Or echoTries >= 10
+                If NumOfAddrLSB <> STARTaddrMSB Then ftStatus = FT_OTHER_ERROR : Exit Do
                 NumOfAddrLSB = 0
                 Do
                     ftStatus = WriteRegister(Dev, 619, WordsPerReadOutRow)
                     ReadRegister(Dev, 619, NumOfAddrLSB)
-                Loop Until NumOfAddrLSB = WordsPerReadOutRow
+                    echoTries += 1
+                Loop Until NumOfAddrLSB = WordsPerReadOutRow Or ftStatus <> FT_OK Or echoTries >= 10
+                If NumOfAddrLSB <> WordsPerReadOutRow Then ftStatus = FT_OTHER_ERROR : Exit Do
 
                 ftStatus = WriteRegister(Dev, 616, 39293)
 
@@ -593,6 +602,7 @@ Public Class COM_USB2
                     ' 2 s have passed since the request. The wait polls without sleeping.
                     If TimeSpan.FromTicks(Ttest_a.Ticks - Ttest_b.Ticks).Seconds > 1 Then
                         Cancel = True
+                        ftStatus = FT_OTHER_ERROR
                         MsgBox("Timeout reached during ReadRegisterHS.")
                     End If
 
@@ -620,6 +630,7 @@ Public Class COM_USB2
             If loop_counter2 >= 1000 Then
                 EPC_User_Interface.AddToLogFile(EPC_User_Interface.LOGFILE_FULLPATHNAME, vbCr & Date.Now.ToString("yyyy/MM/dd HH:mm:ss") & vbCr)
                 EPC_User_Interface.AddToLogFile(EPC_User_Interface.LOGFILE_FULLPATHNAME, "ReadRegisterHS: Max. sequences reached during transfer of " & EPC_User_Interface.System_Filename & vbCr)
+                ftStatus = FT_OTHER_ERROR
             End If
 
             Dim T_Last As DateTime = Now
@@ -640,9 +651,9 @@ Public Class COM_USB2
                     Threading.Thread.Sleep(100)
                     Connect(Dev, Dev.LastDeviceDescr)
                     Threading.Thread.Sleep(200)
-                    ' Forcing FT_OK ends the outer loop right after a reconnect, so this call does
-                    ' not request the data again.
-                    ftStatus = FT_OK
+                    ' The outer loop ends right after a reconnect, so this call does not request
+                    ' the data again, and the failed status is returned.
+                    Exit Do
                 End If
                 Application.DoEvents()
             End If

@@ -148,6 +148,7 @@ Public Class EPC_User_Interface
         If Not My.Computer.FileSystem.FileExists("C:\WINDOWS\System32\FTD2XX.DLL") Then
             MsgBox("ERROR: Driver not installed or device not connected.")
             Me.Close()
+            Exit Sub
         End If
 
         Load_Status = "Get number of devices..."
@@ -239,7 +240,8 @@ Public Class EPC_User_Interface
     ''' <summary>
     ''' Each D2XX setup step runs only if the previous one returned FT_OK, and the first failure
     ''' ends the chain. The port is set to 230400 baud, 8N1, RTS/CTS flow control, with the latency
-    ''' timer at 2 ms. Returns FT_OK only if every step succeeded; otherwise -1 is returned.
+    ''' timer at 2 ms. Returns FT_OK only if every step succeeded; otherwise -1 is returned, and a
+    ''' device that opened is closed again.
     ''' </summary>
     Private Function USB_Connect() As Integer
         Dim Status As Integer = -1
@@ -284,6 +286,7 @@ Public Class EPC_User_Interface
                     End If
                 End If
             End If
+            If Status <> D2XX_Unit_NET.FT_OK Then D2XX_Unit_NET.FT_Close(D2XX_Unit_NET.FT_Handle)
         End If
 
         USB_Connect = Status
@@ -312,7 +315,12 @@ Public Class EPC_User_Interface
         End Try
 
         TcPSocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
-        Dim RemoteEP As New IPEndPoint(IPAddress.Parse(IP_Address), 5025)
+        Dim Address As IPAddress = Nothing
+        If Not IPAddress.TryParse(IP_Address, Address) Then
+            MsgBox("TCP Connection to " + IP_Address + " failed.")
+            Exit Function
+        End If
+        Dim RemoteEP As New IPEndPoint(Address, 5025)
         Me.Cursor = Cursors.WaitCursor
         If TcPSocket.BeginConnect(RemoteEP, Nothing, Nothing).AsyncWaitHandle.WaitOne(2000, False) = False Then
             Me.Cursor = Cursors.Default
@@ -658,7 +666,7 @@ Public Class EPC_User_Interface
             Timer1.Stop()
             LabelStatus.Text = "Status: Not Connected"
             GroupBoxControls.Enabled = False
-            CreateDiagnosisFileToolStripMenuItem.Enabled = True
+            CreateDiagnosisFileToolStripMenuItem.Enabled = False
             DisconnectToolStripMenuItem.Enabled = True
             USBDescriptor.Text = ""
             LabelModuleType.Text = ""
@@ -1084,17 +1092,15 @@ Public Class EPC_User_Interface
     End Class
 
     ''' <summary>
-    ''' Returns 1 whenever a link is open, whatever the transfer did, and 0 when none is. Callers
-    ''' testing Status &gt; 0 only learn that a link exists.
+    ''' Returns 1 when the read over the open link succeeded, and 0 when it failed or no link is
+    ''' open, so callers testing Status &gt; 0 keep their value on a failed read.
     ''' </summary>
     Public Function ReadRegister(ByVal RegAddr As Integer, ByRef RegData As Integer) As Integer
 
         If IsConnectedByUSB Then
-            ReadRegisterUSB(RegAddr, RegData)
-            ReadRegister = 1
+            ReadRegister = If(ReadRegisterUSB(RegAddr, RegData) = 0, 1, 0)
         ElseIf IsConnectedByLAN Then
-            ReadRegisterLAN(RegAddr, RegData)
-            ReadRegister = 1
+            ReadRegister = If(ReadRegisterLAN(RegAddr, RegData) > 0, 1, 0)
         Else
             ReadRegister = 0
         End If
@@ -1102,13 +1108,12 @@ Public Class EPC_User_Interface
 
     Public Function ReadRegisterLAN(ByVal RegAddr As Integer, ByRef RegData As UInt32) As Integer
         Dim ReceivedBytes(1023) As Byte
-        Dim Ans As Integer
 
         Dim CommandBytes() As Byte = New Byte() {82, RegAddr >> 8, RegAddr Mod 256}
 
         Dim BytesReceived As Integer = ReadRegisterLAN_RAW(CommandBytes, ReceivedBytes)
         ' BytesReceived is already a register count from ReadRegisterLAN_RAW. When nothing
-        ' arrives, RegData is left as it was. The function itself returns 0.
+        ' arrives, RegData is left as it was and the function returns 0.
         Dim OutputArray((BytesReceived \ 2) - 1) As Integer
         Dim i As Integer
 
@@ -1120,7 +1125,7 @@ Public Class EPC_User_Interface
             RegData = OutputArray(0)  'LAN read returns number of bytes (e.g. 2)
         End If
 
-        Return Ans
+        Return BytesReceived
     End Function
 
 
@@ -1131,7 +1136,6 @@ Public Class EPC_User_Interface
     Public Function ReadRegisterLAN(ByVal RegAddr() As Integer, ByRef RegData() As UInt32) As Integer
         Dim ReceivedBytes(1023) As Byte
 
-        Dim Ans As Integer
         Dim NumberOfRegisters = RegAddr.Length
         Dim CommandBytes() As Byte = New Byte(2 * NumberOfRegisters + 1) {}
         CommandBytes(0) = 77
@@ -1166,7 +1170,7 @@ Public Class EPC_User_Interface
         Next
 
         RegData = OutputArray
-        Return Ans
+        Return BytesReceived
 
     End Function
 
@@ -1296,7 +1300,7 @@ Public Class EPC_User_Interface
                 ' ms. Above 50, selecting the placeholder closes the device and USB_Connect
                 ' reopens it. Above 60, a message box waits for the user. Above 61, the loop gives
                 ' up and returns the nonzero status. At count 61, both the message and the reopen
-                ' happen.
+                ' happen. These steps run on the window's thread, also when the poll is reading.
                 If (status <> 0) Then
                     RATimeOutCounter = RATimeOutCounter + 1
 
@@ -1305,19 +1309,19 @@ Public Class EPC_User_Interface
                     End If
 
                     If RATimeOutCounter > 61 Then
-                        ComPortsBox.SelectedIndex = 0
+                        Me.Invoke(Sub() ComPortsBox.SelectedIndex = 0)
                         D2XX_Unit_NET.Sleep(200)
                         Exit Do
                     End If
 
                     If RATimeOutCounter > 60 Then
-                        MsgBox("Connection to USB device '" + D2XX_Unit_NET.FT_Description + "' is lost." + Chr(13) + "Please ensure that the device is connected and powered." + Chr(13) + "Press OK to resume.")
+                        Me.Invoke(Sub() MsgBox("Connection to USB device '" + D2XX_Unit_NET.FT_Description + "' is lost." + Chr(13) + "Please ensure that the device is connected and powered." + Chr(13) + "Press OK to resume."))
                     End If
 
                     If RATimeOutCounter > 50 Then
-                        ComPortsBox.SelectedIndex = 0
+                        Me.Invoke(Sub() ComPortsBox.SelectedIndex = 0)
                         D2XX_Unit_NET.Sleep(200)
-                        USB_Connect()
+                        Me.Invoke(Sub() USB_Connect())
                         D2XX_Unit_NET.Sleep(200)
                     End If
 
@@ -1431,7 +1435,7 @@ Public Class EPC_User_Interface
                         ExitFlag = True
                     End If
 
-                    Do
+                    Do While (BytesInBuffer >= BytesPerRegister)
 
                         Dim NumReads As Integer = Math.Floor(BytesInBuffer / BytesPerRegister)
                         BytesInBuffer = BytesPerRegister * NumReads
@@ -1451,7 +1455,7 @@ Public Class EPC_User_Interface
                         Else
                             BytesInBuffer = 0
                         End If
-                    Loop While (BytesInBuffer >= BytesPerRegister)
+                    Loop
 
                     ' For example, 1024 words with RegStart 0 and RegStop 1023 give 1024 / 1023 *
                     ' 100, rounded to 100.
@@ -1467,19 +1471,19 @@ Public Class EPC_User_Interface
                 End If
 
                 If RATimeOutCounter > 61 Then
-                    ComPortsBox.SelectedIndex = 0
+                    Me.Invoke(Sub() ComPortsBox.SelectedIndex = 0)
                     D2XX_Unit_NET.Sleep(200)
                     Exit Do
                 End If
 
                 If RATimeOutCounter > 60 Then
-                    MsgBox("Connection to USB device '" + D2XX_Unit_NET.FT_Description + "' is lost." + Chr(13) + "Please ensure that the device is connected and powered." + Chr(13) + "Press OK to resume.")
+                    Me.Invoke(Sub() MsgBox("Connection to USB device '" + D2XX_Unit_NET.FT_Description + "' is lost." + Chr(13) + "Please ensure that the device is connected and powered." + Chr(13) + "Press OK to resume."))
                 End If
 
                 If RATimeOutCounter > 50 Then
-                    ComPortsBox.SelectedIndex = 0
+                    Me.Invoke(Sub() ComPortsBox.SelectedIndex = 0)
                     D2XX_Unit_NET.Sleep(200)
-                    USB_Connect()
+                    Me.Invoke(Sub() USB_Connect())
                     D2XX_Unit_NET.Sleep(200)
                 End If
 
@@ -1553,19 +1557,19 @@ Public Class EPC_User_Interface
                     End If
 
                     If WATimeOutCounter > 61 Then
-                        ComPortsBox.SelectedIndex = 0
+                        Me.Invoke(Sub() ComPortsBox.SelectedIndex = 0)
                         D2XX_Unit_NET.Sleep(200)
                         Exit Do
                     End If
 
                     If WATimeOutCounter > 60 Then
-                        MsgBox("Connection to USB device '" + D2XX_Unit_NET.FT_Description + "' is lost." + Chr(13) + "Please ensure that the device is connected and powered." + Chr(13) + "Press OK to resume.")
+                        Me.Invoke(Sub() MsgBox("Connection to USB device '" + D2XX_Unit_NET.FT_Description + "' is lost." + Chr(13) + "Please ensure that the device is connected and powered." + Chr(13) + "Press OK to resume."))
                     End If
 
                     If WATimeOutCounter > 50 Then
-                        ComPortsBox.SelectedIndex = 0
+                        Me.Invoke(Sub() ComPortsBox.SelectedIndex = 0)
                         D2XX_Unit_NET.Sleep(200)
-                        USB_Connect()
+                        Me.Invoke(Sub() USB_Connect())
                         D2XX_Unit_NET.Sleep(200)
                     End If
 
@@ -1649,12 +1653,13 @@ Public Class EPC_User_Interface
 
     ''' <summary>
     ''' Ticks once per second. When the set duration is reached, it asks the poll to stop and save
-    ''' the histogram, and hands progress display to Transfer_Timer.
+    ''' the histogram, and hands progress display to Transfer_Timer. A duration below 1 s, as from a
+    ''' field left blank, ends at the first tick.
     ''' </summary>
     Private Sub Histogram_Timer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Histogram_Timer.Tick
         HistogramProgressCounter = HistogramProgressCounter + 1
         ProgressFormX.Text = "Recording. " & (Histogram_Duration - HistogramProgressCounter) & " of " & Histogram_Duration & " second(s) remaining."
-        Progress = HistogramProgressCounter / Histogram_Duration * ProgressFormX.ProgressBar.Maximum
+        Progress = HistogramProgressCounter / Math.Max(1, Histogram_Duration) * ProgressFormX.ProgressBar.Maximum
         ProgressFormX.ProgressBar.Value = Math.Min(Progress, 100)
         ProgressFormX.LabelProgressPercentage.Text = Progress & " %"
         ProgressFormX.Show()

@@ -148,9 +148,10 @@ Public Class HarmonicsDetectionForm
 
         ' Normalizes first!
         Dim SW As Single
-        ' Val gives 0 for empty or unparsable text, so if all three boxes read 0, SW is 0 and
-        ' every weight becomes NaN.
+        ' Val gives 0 for empty or unparsable text, so if all three boxes read 0, SW is taken as 1
+        ' and every weight stays 0.
         SW = (ST0 + ST1 + ST2)
+        If SW = 0 Then SW = 1
         ST0 = ST0 / SW
         ST1 = ST1 / SW
         ST2 = ST2 / SW

@@ -59,6 +59,12 @@ Public Class JobTests
         ShowsTheIdentity(Main)
         Assert.True(GALREVIO.My.MySettings.Default.LastConnectedByLAN)
         Assert.Equal("127.0.0.1", GALREVIO.My.MySettings.Default.LastIpAddress)
+        ' An address that does not parse fails like an unreachable one.
+        OnUi(Sub() Main.DisconnectToolStripMenuItem.PerformClick())
+        Assert.True(Until(Function() Not Main.Timer1.Enabled AndAlso Main.ButtonLanDeviceConnect.Enabled))
+        OnUi(Sub() Main.TextBoxLanDevice.Text = "localhost")
+        ClickAndAnswer(Sub() Main.ButtonLanDeviceConnect.PerformClick(), DialogResult.OK)
+        Assert.True(Until(Function() GALREVIO.My.MySettings.Default.LastIpAddress = "localhost" AndAlso Main.LabelModuleType.Text = ""))
     End Sub
 
     <Fact>
@@ -70,6 +76,25 @@ Public Class JobTests
         Assert.True(Until(Function() Main.FeedbackSignalValue.Text = "(8192)" AndAlso Main.FeedbackSignalPercentage.Text = "025.0 %" AndAlso Main.IntensBarPanel.Width = 140 AndAlso
                               Main.LabelPhotoCurrent1.Text = "1000" AndAlso Main.PanelPhotoCurr1.Width = 34 AndAlso Main.LabelPhotoCurrent2.Text = "3000" AndAlso Main.PanelPhotoCurr2.Width = 103))
         Unit.Write(64, 16384)
+        ' The cable pulled: the poll's reads fail, and its reconnect and messages run on the window's
+        ' thread until it gives up; the last reading stays shown.
+        Dim Poll As ComponentModel.BackgroundWorker = GetType(EPC_User_Interface).GetField("_BGW", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main)
+        Dim Cable As Reflection.FieldInfo = GetType(D2XX_Unit_NET).GetField("Cable", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            Assert.True(Until(Function() Main.FeedbackSignalValue.Text = "(16384)"))
+            Dim Pulled As Net.Sockets.TcpClient = Cable.GetValue(Nothing)
+            Cable.SetValue(Nothing, Nothing)
+            Pulled.Close()
+            Assert.True(Until(Function()
+                                  Dim Box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(F) F.Modal)
+                                  If Box IsNot Nothing Then Box.DialogResult = DialogResult.OK
+                                  Return Box Is Nothing AndAlso Not Poll.IsBusy AndAlso Main.LabelStatus.Text = "Status: Not Connected"
+                              End Function))
+            Assert.Equal("(16384)", OnUi(Function() Main.FeedbackSignalValue.Text))
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
     End Sub
 
     <Fact>
@@ -97,6 +122,13 @@ Public Class JobTests
                  Main.NumericUpDownDetectionMode.Value = 2
              End Sub)
         Assert.True(Until(Function() Addresses.Select(AddressOf Unit.Read).SequenceEqual({2, 0, 250, 300, 9, 6, 40, 50, 2})))
+        ' Reads that fail over LAN change no setting in the window.
+        Dim Link As Net.Sockets.Socket = GetType(EPC_User_Interface).GetField("TcPSocket", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main)
+        Link.Close()
+        Threading.Thread.Sleep(1000)
+        Assert.True(OnUi(Function() Main.NumericUpDownControlGain.Value = 250 AndAlso Main.NumericUpDownErrorSignalDelay.Value = 40))
+        OnUi(Sub() Main.DisconnectToolStripMenuItem.PerformClick())
+        Assert.True(Until(Function() Not Main.Timer1.Enabled))
     End Sub
 
     <Fact>
@@ -153,7 +185,10 @@ Public Class JobTests
         SyncLock Unit.Registers
             Unit.Bins(7) = 5 + 3 * 65536L + (2L << 32)
         End SyncLock
-        SetField(Main, "Trigger_Histogram_Stop", CByte(1))
+        ' With the duration field left blank, the recording ends at the timer's first tick.
+        SetField(Main, "Histogram_Duration", 0)
+        SetField(Main, "HistogramProgressCounter", 0)
+        ClickAndAnswer(Sub() Main.Histogram_Timer.Start(), DialogResult.OK)
         Assert.True(Until(Function() IO.File.ReadAllLines(File).Length = 1025))
         Dim Lines() As String = IO.File.ReadAllLines(File)
         Assert.Equal("00008590131205", Lines(8))
@@ -176,6 +211,14 @@ Public Class JobTests
         Dim Main As EPC_User_Interface = Connected(False)
         OnUi(Sub() Main.HarmonicsDetectionToolStripMenuItem.PerformClick())
         Dim Harmonics As HarmonicsDetectionForm = OnUi(Function() GALREVIO.My.MyProject.Forms.HarmonicsDetectionForm)
+        ' Weight boxes left empty are set as zero weights.
+        OnUi(Sub()
+                 Harmonics.TextBoxWeight0.Text = ""
+                 Harmonics.TextBoxWeight1.Text = ""
+                 Harmonics.TextBoxWeight2.Text = ""
+                 Harmonics.Button_Set_External_Weights.PerformClick()
+             End Sub)
+        Assert.True(Until(Function() {&H72, &H73, &H74}.Select(AddressOf Unit.Read).SequenceEqual({0, 0, 0})))
         OnUi(Sub()
                  Click(Harmonics.Button_Detect234)
                  If Main.GUI_Harmonics_Detection_Enable = 0 Then Click(Harmonics.Button_Detect_Harmonics)
