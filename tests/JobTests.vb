@@ -86,11 +86,7 @@ Public Class JobTests
             Dim Pulled As Net.Sockets.TcpClient = Cable.GetValue(Nothing)
             Cable.SetValue(Nothing, Nothing)
             Pulled.Close()
-            Assert.True(Until(Function()
-                                  Dim Box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(F) F.Modal)
-                                  If Box IsNot Nothing Then Box.DialogResult = DialogResult.OK
-                                  Return Box Is Nothing AndAlso Not Poll.IsBusy AndAlso Main.LabelStatus.Text = "Status: Not Connected"
-                              End Function))
+            Assert.True(Until(Function() Not Answered(DialogResult.OK) AndAlso Not Poll.IsBusy AndAlso Main.LabelStatus.Text = "Status: Not Connected"))
             Assert.Equal("(16384)", OnUi(Function() Main.FeedbackSignalValue.Text))
         Finally
             Control.CheckForIllegalCrossThreadCalls = False

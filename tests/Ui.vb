@@ -56,12 +56,17 @@ Public Module Ui
     ''' </summary>
     Public Sub ClickAndAnswer(ByVal Click As Action, ByVal Answer As DialogResult)
         Host.BeginInvoke(Click)
-        Assert.True(Until(Function()
-                              Dim Box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(F) F.Modal)
-                              If Box IsNot Nothing Then Box.DialogResult = Answer
-                              Return Box IsNot Nothing
-                          End Function))
+        Assert.True(Until(Function() Answered(Answer)))
     End Sub
+
+    ''' <summary>
+    ''' Answers the message box or dialog that is open, on the UI thread; False when none is.
+    ''' </summary>
+    Public Function Answered(ByVal Answer As DialogResult) As Boolean
+        Dim Box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(F) F.Modal)
+        If Box IsNot Nothing Then Box.DialogResult = Answer
+        Return Box IsNot Nothing
+    End Function
 
     ''' <summary>
     ''' A click on a check box styled as a button, which has no PerformClick.
