@@ -519,12 +519,12 @@ Public Class EPC_User_Interface
 
         ' Three mode bits: a value of 3 allows modes 0..2, 0 disables the control, and 7 keeps the
         ' designer maximum of 3.
-        Dim NumberOfddd As Integer = ((EPC_Capabilities >> 5) And &H7)
-        If NumberOfddd < 7 Then
+        Dim NumberOfDetectionModes As Integer = ((EPC_Capabilities >> 5) And &H7)
+        If NumberOfDetectionModes < 7 Then
             NumericUpDownDetectionMode.Value = 0
-            NumericUpDownDetectionMode.Maximum = Math.Max(0, NumberOfddd - 1)
+            NumericUpDownDetectionMode.Maximum = Math.Max(0, NumberOfDetectionModes - 1)
 
-            If NumberOfddd = 0 Then
+            If NumberOfDetectionModes = 0 Then
                 NumericUpDownDetectionMode.Enabled = False
             End If
         End If
@@ -689,15 +689,13 @@ Public Class EPC_User_Interface
     Private Sub BGW_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BGW.DoWork
         Dim Status As Integer
         Dim ReceivedData As UInt16
-        Dim GUIData As UInt16
-        Dim EpsDataPhase As UInt16
-        Dim GUIControlSpeed As Integer
-        Dim GUIDitherAmplitude As UInt16
-        Dim GUISignalDelay As UInt16
-        Dim GUIControlEnable As Byte
-        Dim GUIControlMaximize As Byte
-        Dim GUIOpticalSW As UInt16
-        Dim EPCOpticalSW As UInt16
+        Dim ReceivedControlSpeed As Integer
+        Dim ReceivedDitherAmplitude As UInt16
+        Dim ReceivedSignalDelay As UInt16
+        Dim ReceivedControlEnable As Byte
+        Dim ReceivedControlMaximize As Byte
+        Dim ReceivedOpticalSW As UInt16
+        Dim ReceivedDetectorSW As UInt16
 
         Status = ReadRegister(RegFeedbackSample, ReceivedData)
 
@@ -766,8 +764,7 @@ Public Class EPC_User_Interface
 
             'Check if value changed by GUI or by by EPC's front panel.
             If GUI_Control_Gain <> EPS_Control_Gain Then
-                GUIData = GUI_Control_Gain
-                Status = WriteRegister(RegControlGain, GUIData)
+                Status = WriteRegister(RegControlGain, GUI_Control_Gain)
                 EPS_Control_Gain = GUI_Control_Gain
             Else
                 If (ReceivedData <> GUI_Control_Gain) Then
@@ -790,8 +787,7 @@ Public Class EPC_User_Interface
                     EN_3DOF = False
                 Else
                     If GUI_Phase_Control_Gain <> EPS_Phase_Control_Gain Then
-                        EpsDataPhase = GUI_Phase_Control_Gain
-                        Status = WriteRegister(RegPhaseControlGain, EpsDataPhase)
+                        Status = WriteRegister(RegPhaseControlGain, GUI_Phase_Control_Gain)
                         EPS_Phase_Control_Gain = GUI_Phase_Control_Gain
                     Else
                         If (ReceivedData <> GUI_Phase_Control_Gain) Then
@@ -811,8 +807,7 @@ Public Class EPC_User_Interface
 
                 'Check if value changed by GUI or by by EPC's front panel.
                 If GUI_Phase_Delay <> EPS_Phase_Delay Then
-                    EpsDataPhase = GUI_Phase_Delay
-                    Status = WriteRegister(RegPhaseErrorDelay, EpsDataPhase)
+                    Status = WriteRegister(RegPhaseErrorDelay, GUI_Phase_Delay)
                     EPS_Phase_Delay = GUI_Phase_Delay
                 Else
                     If (ReceivedData <> GUI_Phase_Delay) Then
@@ -823,8 +818,8 @@ Public Class EPC_User_Interface
             End If
         End If
 
-        GUIControlSpeed = 0
-        Status = ReadRegister(RegControlSpeed, GUIControlSpeed)
+        ReceivedControlSpeed = 0
+        Status = ReadRegister(RegControlSpeed, ReceivedControlSpeed)
 
         If Status > 0 Then
 
@@ -833,15 +828,15 @@ Public Class EPC_User_Interface
                 WriteRegister(RegControlSpeed, GUI_Control_Speed)
                 EPS_Control_Speed = GUI_Control_Speed
             Else
-                If (GUIControlSpeed <> GUI_Control_Speed) Then
-                    GUI_Control_Speed = GUIControlSpeed
-                    EPS_Control_Speed = GUIControlSpeed
+                If (ReceivedControlSpeed <> GUI_Control_Speed) Then
+                    GUI_Control_Speed = ReceivedControlSpeed
+                    EPS_Control_Speed = ReceivedControlSpeed
                 End If
             End If
         End If
 
-        GUIDitherAmplitude = 0
-        Status = ReadRegister(RegDitherAmplitude, GUIDitherAmplitude)
+        ReceivedDitherAmplitude = 0
+        Status = ReadRegister(RegDitherAmplitude, ReceivedDitherAmplitude)
 
         If Status > 0 Then
 
@@ -850,15 +845,15 @@ Public Class EPC_User_Interface
                 Status = WriteRegister(RegDitherAmplitude, GUI_Dither_Amplitude)
                 EPS_Dither_Amplitude = GUI_Dither_Amplitude
             Else
-                If (GUIDitherAmplitude <> GUI_Dither_Amplitude) Then
-                    GUI_Dither_Amplitude = GUIDitherAmplitude
-                    EPS_Dither_Amplitude = GUIDitherAmplitude
+                If (ReceivedDitherAmplitude <> GUI_Dither_Amplitude) Then
+                    GUI_Dither_Amplitude = ReceivedDitherAmplitude
+                    EPS_Dither_Amplitude = ReceivedDitherAmplitude
                 End If
             End If
         End If
 
-        GUISignalDelay = 0
-        Status = ReadRegister(RegErrorSignalDelay, GUISignalDelay)
+        ReceivedSignalDelay = 0
+        Status = ReadRegister(RegErrorSignalDelay, ReceivedSignalDelay)
 
         If Status > 0 Then
 
@@ -867,15 +862,15 @@ Public Class EPC_User_Interface
                 Status = WriteRegister(RegErrorSignalDelay, GUI_Signal_Delay)
                 EPS_Signal_Delay = GUI_Signal_Delay
             Else
-                If (GUISignalDelay <> GUI_Signal_Delay) Then
-                    GUI_Signal_Delay = GUISignalDelay
-                    EPS_Signal_Delay = GUISignalDelay
+                If (ReceivedSignalDelay <> GUI_Signal_Delay) Then
+                    GUI_Signal_Delay = ReceivedSignalDelay
+                    EPS_Signal_Delay = ReceivedSignalDelay
                 End If
             End If
         End If
 
-        GUIControlEnable = 0
-        Status = ReadRegister(RegControlEnable, GUIControlEnable)
+        ReceivedControlEnable = 0
+        Status = ReadRegister(RegControlEnable, ReceivedControlEnable)
 
         If Status > 0 Then
 
@@ -884,15 +879,15 @@ Public Class EPC_User_Interface
                 Status = WriteRegister(RegControlEnable, GUI_Control_Enable)
                 EPS_Control_Enable = GUI_Control_Enable
             Else
-                If (GUIControlEnable <> GUI_Control_Enable) Then
-                    GUI_Control_Enable = GUIControlEnable
-                    EPS_Control_Enable = GUIControlEnable
+                If (ReceivedControlEnable <> GUI_Control_Enable) Then
+                    GUI_Control_Enable = ReceivedControlEnable
+                    EPS_Control_Enable = ReceivedControlEnable
                 End If
             End If
         End If
 
-        GUIControlMaximize = 0
-        Status = ReadRegister(RegMaximizeFeedback, GUIControlMaximize)
+        ReceivedControlMaximize = 0
+        Status = ReadRegister(RegMaximizeFeedback, ReceivedControlMaximize)
 
         If Status > 0 Then
 
@@ -901,23 +896,22 @@ Public Class EPC_User_Interface
                 Status = WriteRegister(RegMaximizeFeedback, GUI_Control_Maximize)
                 EPS_Control_Maximize = GUI_Control_Maximize
             Else
-                If (GUIControlMaximize <> GUI_Control_Maximize) Then
-                    GUI_Control_Maximize = GUIControlMaximize
-                    EPS_Control_Maximize = GUIControlMaximize
+                If (ReceivedControlMaximize <> GUI_Control_Maximize) Then
+                    GUI_Control_Maximize = ReceivedControlMaximize
+                    EPS_Control_Maximize = ReceivedControlMaximize
                 End If
             End If
         End If
 
-        ' Register 8 holds the detector mode in bits 0-1 and the optical switch in bit 8. After
-        ' masking, EPCOpticalSW holds the mode and GUIOpticalSW holds the switch bit. Both go back
-        ' in one write as their sum: switch on with mode 2 gives &H102.
-        GUIOpticalSW = 0
-        EPCOpticalSW = 0
-        Status = ReadRegister(RegDetectorSW1, EPCOpticalSW)
+        ' Register 8 holds the detector mode in bits 0-1 and the optical switch in bit 8. Both go
+        ' back in one write as their sum: switch on with mode 2 gives &H102.
+        ReceivedOpticalSW = 0
+        ReceivedDetectorSW = 0
+        Status = ReadRegister(RegDetectorSW1, ReceivedDetectorSW)
 
         If Status > 0 Then
-            GUIOpticalSW = EPCOpticalSW And &H100
-            EPCOpticalSW = EPCOpticalSW And &H3
+            ReceivedOpticalSW = ReceivedDetectorSW And &H100
+            ReceivedDetectorSW = ReceivedDetectorSW And &H3
 
             'Check if value changed by GUI or by by EPC's front panel.
             If (GUI_DetectorSW <> EPC_DetectorSW) Or (GUI_OpticalSW <> EPC_OpticalSW) Then
@@ -925,11 +919,11 @@ Public Class EPC_User_Interface
                 EPC_DetectorSW = GUI_DetectorSW
                 EPC_OpticalSW = GUI_OpticalSW
             Else
-                If (EPCOpticalSW <> GUI_DetectorSW) Or (GUIOpticalSW <> GUI_OpticalSW) Then
-                    GUI_DetectorSW = EPCOpticalSW
-                    EPC_DetectorSW = EPCOpticalSW
-                    GUI_OpticalSW = GUIOpticalSW
-                    EPC_OpticalSW = GUIOpticalSW
+                If (ReceivedDetectorSW <> GUI_DetectorSW) Or (ReceivedOpticalSW <> GUI_OpticalSW) Then
+                    GUI_DetectorSW = ReceivedDetectorSW
+                    EPC_DetectorSW = ReceivedDetectorSW
+                    GUI_OpticalSW = ReceivedOpticalSW
+                    EPC_OpticalSW = ReceivedOpticalSW
                 End If
             End If
         End If
