@@ -34,21 +34,21 @@ Public Class EPC_User_Interface
     Private System_Filename As String
 
     Private GUI_Control_Gain As UInt16 = 0
-    Private EPS_Control_Gain As UInt16 = 0
+    Private EPC_Control_Gain As UInt16 = 0
     Private GUI_Phase_Control_Gain As UInt16 = 0
-    Private EPS_Phase_Control_Gain As UInt16 = 0
+    Private EPC_Phase_Control_Gain As UInt16 = 0
     Private GUI_Control_Speed As Integer = 0
-    Private EPS_Control_Speed As Integer = 0
+    Private EPC_Control_Speed As Integer = 0
     Private GUI_Dither_Amplitude As UInt16 = 0
-    Private EPS_Dither_Amplitude As UInt16 = 0
+    Private EPC_Dither_Amplitude As UInt16 = 0
     Private GUI_Signal_Delay As UInt16 = 0
     Private GUI_Phase_Delay As UInt16 = 0
-    Private EPS_Signal_Delay As UInt16 = 0
-    Private EPS_Phase_Delay As UInt16 = 0
+    Private EPC_Signal_Delay As UInt16 = 0
+    Private EPC_Phase_Delay As UInt16 = 0
     Private GUI_Control_Enable As Byte = 0
-    Private EPS_Control_Enable As Byte = 0
+    Private EPC_Control_Enable As Byte = 0
     Private GUI_Control_Maximize As Byte = 0
-    Private EPS_Control_Maximize As Byte = 0
+    Private EPC_Control_Maximize As Byte = 0
     Private Feedback_Sample As Integer = 0
     Private PhotoCurrent1 As UInt16 = 0
     Private PhotoCurrent2 As UInt16 = 0
@@ -197,23 +197,23 @@ Public Class EPC_User_Interface
 
             GroupBoxControls.Enabled = False
 
-            ' GUI and EPS copies get the same starting value, so the first poll sees no pending
+            ' GUI and EPC copies get the same starting value, so the first poll sees no pending
             ' user change and adopts whatever the device reports instead of overwriting it.
             GUI_Control_Gain = CType(NumericUpDownControlGain.Value, UInt16)
             GUI_Phase_Control_Gain = CType(NumericUpDownPhaseControlGain.Value, UInt16)
-            EPS_Control_Gain = CType(NumericUpDownControlGain.Value, UInt16)
-            EPS_Phase_Control_Gain = CType(NumericUpDownPhaseControlGain.Value, UInt16)
+            EPC_Control_Gain = CType(NumericUpDownControlGain.Value, UInt16)
+            EPC_Phase_Control_Gain = CType(NumericUpDownPhaseControlGain.Value, UInt16)
 
             GUI_Dither_Amplitude = CType(NumericUpDownDitherAmplitude.Value, UInt16)
-            EPS_Dither_Amplitude = CType(NumericUpDownDitherAmplitude.Value, UInt16)
+            EPC_Dither_Amplitude = CType(NumericUpDownDitherAmplitude.Value, UInt16)
 
             GUI_Signal_Delay = CType(NumericUpDownErrorSignalDelay.Value, UInt16)
             GUI_Phase_Delay = CType(NumericUpDownErrorSignalDelay.Value, UInt16)
-            EPS_Signal_Delay = CType(NumericUpDownErrorSignalDelay.Value, UInt16)
-            EPS_Phase_Delay = CType(NumericUpDownErrorSignalDelay.Value, UInt16)
+            EPC_Signal_Delay = CType(NumericUpDownErrorSignalDelay.Value, UInt16)
+            EPC_Phase_Delay = CType(NumericUpDownErrorSignalDelay.Value, UInt16)
 
             GUI_Control_Speed = CType(NumericUpDownControlSpeed.Value, Int32)
-            EPS_Control_Speed = CType(NumericUpDownControlSpeed.Value, Int32)
+            EPC_Control_Speed = CType(NumericUpDownControlSpeed.Value, Int32)
         End If
     End Sub
     ''' <summary>
@@ -681,7 +681,7 @@ Public Class EPC_User_Interface
 
     ''' <summary>
     ''' Main poll, run by Timer1 on a worker thread. Each setting is kept as two copies: GUI_x is
-    ''' what the form shows or the user entered, and EPS_x/EPC_x is the last value known to be on
+    ''' what the form shows or the user entered, and EPC_x is the last value known to be on
     ''' the device. If the two differ, the user changed it and GUI_x is written. Otherwise a
     ''' differing device value means the front panel changed it, and it is adopted into both copies.
     ''' A user change made between polls therefore wins over a front-panel change in the same poll.
@@ -762,14 +762,14 @@ Public Class EPC_User_Interface
 
         If Status Then
 
-            'Check if value changed by GUI or by by EPC's front panel.
-            If GUI_Control_Gain <> EPS_Control_Gain Then
+            'Check if value changed by GUI or by EPC's front panel.
+            If GUI_Control_Gain <> EPC_Control_Gain Then
                 Status = WriteRegister(RegControlGain, GUI_Control_Gain)
-                EPS_Control_Gain = GUI_Control_Gain
+                EPC_Control_Gain = GUI_Control_Gain
             Else
                 If (ReceivedData <> GUI_Control_Gain) Then
                     GUI_Control_Gain = ReceivedData
-                    EPS_Control_Gain = ReceivedData
+                    EPC_Control_Gain = ReceivedData
                 End If
             End If
         End If
@@ -786,13 +786,13 @@ Public Class EPC_User_Interface
                 If ReceivedData = &HFFFF Then
                     EN_3DOF = False
                 Else
-                    If GUI_Phase_Control_Gain <> EPS_Phase_Control_Gain Then
+                    If GUI_Phase_Control_Gain <> EPC_Phase_Control_Gain Then
                         Status = WriteRegister(RegPhaseControlGain, GUI_Phase_Control_Gain)
-                        EPS_Phase_Control_Gain = GUI_Phase_Control_Gain
+                        EPC_Phase_Control_Gain = GUI_Phase_Control_Gain
                     Else
                         If (ReceivedData <> GUI_Phase_Control_Gain) Then
                             GUI_Phase_Control_Gain = ReceivedData
-                            EPS_Phase_Control_Gain = ReceivedData
+                            EPC_Phase_Control_Gain = ReceivedData
                         End If
                     End If
                 End If
@@ -805,14 +805,14 @@ Public Class EPC_User_Interface
 
             If Status > 0 Then
 
-                'Check if value changed by GUI or by by EPC's front panel.
-                If GUI_Phase_Delay <> EPS_Phase_Delay Then
+                'Check if value changed by GUI or by EPC's front panel.
+                If GUI_Phase_Delay <> EPC_Phase_Delay Then
                     Status = WriteRegister(RegPhaseErrorDelay, GUI_Phase_Delay)
-                    EPS_Phase_Delay = GUI_Phase_Delay
+                    EPC_Phase_Delay = GUI_Phase_Delay
                 Else
                     If (ReceivedData <> GUI_Phase_Delay) Then
                         GUI_Phase_Delay = ReceivedData
-                        EPS_Phase_Delay = ReceivedData
+                        EPC_Phase_Delay = ReceivedData
                     End If
                 End If
             End If
@@ -823,14 +823,14 @@ Public Class EPC_User_Interface
 
         If Status > 0 Then
 
-            'Check if value changed by GUI or by by EPC's front panel.
-            If GUI_Control_Speed <> EPS_Control_Speed Then
+            'Check if value changed by GUI or by EPC's front panel.
+            If GUI_Control_Speed <> EPC_Control_Speed Then
                 WriteRegister(RegControlSpeed, GUI_Control_Speed)
-                EPS_Control_Speed = GUI_Control_Speed
+                EPC_Control_Speed = GUI_Control_Speed
             Else
                 If (ReceivedControlSpeed <> GUI_Control_Speed) Then
                     GUI_Control_Speed = ReceivedControlSpeed
-                    EPS_Control_Speed = ReceivedControlSpeed
+                    EPC_Control_Speed = ReceivedControlSpeed
                 End If
             End If
         End If
@@ -840,14 +840,14 @@ Public Class EPC_User_Interface
 
         If Status > 0 Then
 
-            'Check if value changed by GUI or by by EPC's front panel.
-            If GUI_Dither_Amplitude <> EPS_Dither_Amplitude Then
+            'Check if value changed by GUI or by EPC's front panel.
+            If GUI_Dither_Amplitude <> EPC_Dither_Amplitude Then
                 Status = WriteRegister(RegDitherAmplitude, GUI_Dither_Amplitude)
-                EPS_Dither_Amplitude = GUI_Dither_Amplitude
+                EPC_Dither_Amplitude = GUI_Dither_Amplitude
             Else
                 If (ReceivedDitherAmplitude <> GUI_Dither_Amplitude) Then
                     GUI_Dither_Amplitude = ReceivedDitherAmplitude
-                    EPS_Dither_Amplitude = ReceivedDitherAmplitude
+                    EPC_Dither_Amplitude = ReceivedDitherAmplitude
                 End If
             End If
         End If
@@ -857,14 +857,14 @@ Public Class EPC_User_Interface
 
         If Status > 0 Then
 
-            'Check if value changed by GUI or by by EPC's front panel.
-            If GUI_Signal_Delay <> EPS_Signal_Delay Then
+            'Check if value changed by GUI or by EPC's front panel.
+            If GUI_Signal_Delay <> EPC_Signal_Delay Then
                 Status = WriteRegister(RegErrorSignalDelay, GUI_Signal_Delay)
-                EPS_Signal_Delay = GUI_Signal_Delay
+                EPC_Signal_Delay = GUI_Signal_Delay
             Else
                 If (ReceivedSignalDelay <> GUI_Signal_Delay) Then
                     GUI_Signal_Delay = ReceivedSignalDelay
-                    EPS_Signal_Delay = ReceivedSignalDelay
+                    EPC_Signal_Delay = ReceivedSignalDelay
                 End If
             End If
         End If
@@ -874,14 +874,14 @@ Public Class EPC_User_Interface
 
         If Status > 0 Then
 
-            'Check if value changed by GUI or by by EPC's front panel.
-            If GUI_Control_Enable <> EPS_Control_Enable Then
+            'Check if value changed by GUI or by EPC's front panel.
+            If GUI_Control_Enable <> EPC_Control_Enable Then
                 Status = WriteRegister(RegControlEnable, GUI_Control_Enable)
-                EPS_Control_Enable = GUI_Control_Enable
+                EPC_Control_Enable = GUI_Control_Enable
             Else
                 If (ReceivedControlEnable <> GUI_Control_Enable) Then
                     GUI_Control_Enable = ReceivedControlEnable
-                    EPS_Control_Enable = ReceivedControlEnable
+                    EPC_Control_Enable = ReceivedControlEnable
                 End If
             End If
         End If
@@ -891,14 +891,14 @@ Public Class EPC_User_Interface
 
         If Status > 0 Then
 
-            'Check if value changed by GUI or by by EPC's front panel.
-            If GUI_Control_Maximize <> EPS_Control_Maximize Then
+            'Check if value changed by GUI or by EPC's front panel.
+            If GUI_Control_Maximize <> EPC_Control_Maximize Then
                 Status = WriteRegister(RegMaximizeFeedback, GUI_Control_Maximize)
-                EPS_Control_Maximize = GUI_Control_Maximize
+                EPC_Control_Maximize = GUI_Control_Maximize
             Else
                 If (ReceivedControlMaximize <> GUI_Control_Maximize) Then
                     GUI_Control_Maximize = ReceivedControlMaximize
-                    EPS_Control_Maximize = ReceivedControlMaximize
+                    EPC_Control_Maximize = ReceivedControlMaximize
                 End If
             End If
         End If
@@ -913,7 +913,7 @@ Public Class EPC_User_Interface
             ReceivedOpticalSW = ReceivedDetectorSW And &H100
             ReceivedDetectorSW = ReceivedDetectorSW And &H3
 
-            'Check if value changed by GUI or by by EPC's front panel.
+            'Check if value changed by GUI or by EPC's front panel.
             If (GUI_DetectorSW <> EPC_DetectorSW) Or (GUI_OpticalSW <> EPC_OpticalSW) Then
                 WriteRegister(RegDetectorSW1, GUI_OpticalSW + GUI_DetectorSW)
                 EPC_DetectorSW = GUI_DetectorSW
@@ -1017,7 +1017,7 @@ Public Class EPC_User_Interface
 
         ' Setting Value outside Minimum..Maximum throws, hence the clamp. Setting Value also
         ' raises ValueChanged, which stores the shown value in GUI_x. If clamping altered a device
-        ' value, GUI_x then differs from EPS_x and the next poll writes the clamped value to the
+        ' value, GUI_x then differs from EPC_x and the next poll writes the clamped value to the
         ' device.
         NumericUpDownControlGain.Value = Math.Max(NumericUpDownControlGain.Minimum, Math.Min(NumericUpDownControlGain.Maximum, CType(GUI_Control_Gain, Decimal)))
         If EN_3DOF Then
@@ -1892,7 +1892,7 @@ Public Class EPC_User_Interface
     End Sub
 
     ''' <summary>
-    ''' These handlers only update GUI_x. The next poll sees GUI_x differ from EPS_x and writes it.
+    ''' These handlers only update GUI_x. The next poll sees GUI_x differ from EPC_x and writes it.
     ''' They also fire when the completion handler sets Value.
     ''' </summary>
     Private Sub NumericUpDownDetectionMode_ValueChanged(sender As Object, e As EventArgs) Handles NumericUpDownDetectionMode.ValueChanged
