@@ -8,7 +8,7 @@ Public Class EPC_User_Interface
     'Variables for connection over USB or LAN. 
     Private IsConnectedByLAN As Boolean = False 'Type of connection to EPC.
     Private IsConnectedByUSB As Boolean = False
-    Private TcPSocket As Socket 'Socket used for connection to EPC over LAN.
+    Private TcpSocket As Socket 'Socket used for connection to EPC over LAN.
     Private SpaceCount As Byte = 0
     Private LookUpTable As String = "0123456789ABCDEF"
     Private AscLookUpArray() As Byte = {48, 49, 50, 51, 52, 53, 54, 55, 56, 57, 65, 66, 67, 68, 69, 70}
@@ -166,7 +166,7 @@ Public Class EPC_User_Interface
                 TmpStr = Space(64)
                 D2XX_Unit_NET.FT_Status = D2XX_Unit_NET.FT_GetDeviceString(Count - 1, TmpStr, &H40000002)
 
-                If (D2XX_Unit_NET.FT_Status = 0) Then
+                If (D2XX_Unit_NET.FT_Status = D2XX_Unit_NET.FT_OK) Then
                     ' The driver fills a fixed 64-character buffer, and the description ends at
                     ' the first NUL.
                     D2XX_Unit_NET.FT_Description = Strings.Left(TmpStr, InStr(1, TmpStr, Chr(0)) - 1)
@@ -293,7 +293,7 @@ Public Class EPC_User_Interface
     End Function
     ''' <summary>
     ''' Returns 1 on success and -1 on any failure. The socket uses port 5025, a 2 s connect wait
-    ''' and 4 s send/receive timeouts. Shutdown and Close are wrapped because TcPSocket is Nothing
+    ''' and 4 s send/receive timeouts. Shutdown and Close are wrapped because TcpSocket is Nothing
     ''' before the first connect or may already be closed.
     ''' </summary>
     Private Function LAN_Connect(ByVal IP_Address As String)
@@ -303,18 +303,18 @@ Public Class EPC_User_Interface
 
         'Close any old TCP connections
         Try
-            TcPSocket.Shutdown(SocketShutdown.Both)
+            TcpSocket.Shutdown(SocketShutdown.Both)
         Catch ex As Exception
 
         End Try
 
         Try
-            TcPSocket.Close()
+            TcpSocket.Close()
         Catch ex As Exception
 
         End Try
 
-        TcPSocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
+        TcpSocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
         Dim Address As IPAddress = Nothing
         If Not IPAddress.TryParse(IP_Address, Address) Then
             MsgBox("TCP Connection to " + IP_Address + " failed.")
@@ -322,16 +322,16 @@ Public Class EPC_User_Interface
         End If
         Dim RemoteEP As New IPEndPoint(Address, 5025)
         Me.Cursor = Cursors.WaitCursor
-        If TcPSocket.BeginConnect(RemoteEP, Nothing, Nothing).AsyncWaitHandle.WaitOne(2000, False) = False Then
+        If TcpSocket.BeginConnect(RemoteEP, Nothing, Nothing).AsyncWaitHandle.WaitOne(2000, False) = False Then
             Me.Cursor = Cursors.Default
             MsgBox("TCP Connection to " + IP_Address + " failed.")
             Exit Function
         End If
 
-        TcPSocket.ReceiveTimeout = 4000
-        TcPSocket.SendTimeout = 4000
+        TcpSocket.ReceiveTimeout = 4000
+        TcpSocket.SendTimeout = 4000
 
-        If TcPSocket.Handle = 0 Then
+        If TcpSocket.Handle = 0 Then
             MsgBox(0)
         End If
 
@@ -362,9 +362,7 @@ Public Class EPC_User_Interface
         If (ModuleId.StartsWith("EPC") Or ModuleId.StartsWith("EPX")) Then
             ReadCommandBytes = New Byte() {82, 0, 91}
 
-            If ReadRegisterLAN_RAW(ReadCommandBytes, ReceivedBytes) >= 2 Then
-                Dim start = CType(ReceivedBytes(0) * 256 + ReceivedBytes(1), Integer)
-            End If
+            ReadRegisterLAN_RAW(ReadCommandBytes, ReceivedBytes)
 
             IsConnectedByLAN = True
             LabelModuleType.Text = "Status: Connected"
@@ -375,7 +373,7 @@ Public Class EPC_User_Interface
         End If
     End Function
 
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub EPC_User_Interface_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Timer1.Stop()
     End Sub
 
@@ -598,7 +596,7 @@ Public Class EPC_User_Interface
     ''' Assigning SelectedIndex in code raises this too, so setting it to 0 elsewhere acts as a USB
     ''' disconnect through ConnectUsbDeviceButton.
     ''' </summary>
-    Private Sub COMPortsBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComPortsBox.SelectedIndexChanged
+    Private Sub ComPortsBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComPortsBox.SelectedIndexChanged
         ConnectUsbDeviceButton()
     End Sub
 
@@ -627,13 +625,13 @@ Public Class EPC_User_Interface
 
         'Close any old TCP connections
         Try
-            TcPSocket.Shutdown(SocketShutdown.Both)
+            TcpSocket.Shutdown(SocketShutdown.Both)
         Catch ex As Exception
 
         End Try
 
         Try
-            TcPSocket.Close()
+            TcpSocket.Close()
         Catch ex As Exception
 
         End Try
@@ -946,7 +944,7 @@ Public Class EPC_User_Interface
             'File for harmonic data
 
             If GUI_Harmonics_Value_Has_Changed Then
-                GUI_Harmonics_Value_Has_Changed = 0
+                GUI_Harmonics_Value_Has_Changed = False
                 WriteRegister(RegHarmonicsDetectionEnable, (4 * GUI_Harmonics_Selection234) + (2 * GUI_BNC_Output_Enable) + GUI_Harmonics_Detection_Enable)
                 WriteRegister(RegHarmonicsExtWeight0, GUI_Harmonics_Ext_Weight0)
                 WriteRegister(RegHarmonicsExtWeight1, GUI_Harmonics_Ext_Weight1)
@@ -1204,13 +1202,13 @@ Public Class EPC_User_Interface
         End If
 
         Try
-            TcPSocket.Send(Command)
+            TcpSocket.Send(Command)
         Catch ex As Exception
 
         End Try
 
         Try
-            BytesReceived = TcPSocket.Receive(ReceivedData)
+            BytesReceived = TcpSocket.Receive(ReceivedData)
         Catch ex As Exception
 
         End Try
@@ -1514,7 +1512,7 @@ Public Class EPC_User_Interface
     Public Function WriteRegisterLAN(ByVal RegAddr, ByVal RegData) As Integer
         Dim ReceivedBytes(1023) As Byte
         Dim CommandBytes() As Byte = New Byte() {87, RegAddr >> 8, RegAddr Mod 256, CInt(RegData) >> 8, RegData Mod 256}
-        TcPSocket.Send(CommandBytes)
+        TcpSocket.Send(CommandBytes)
         Return 1
     End Function
 
@@ -1574,7 +1572,7 @@ Public Class EPC_User_Interface
         End If
         WriteRegisterUSB = Status
     End Function
-    Private Sub CLoseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseButton.Click
+    Private Sub CloseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseButton.Click
         If IsConnectedByUSB Then USB_Disconnect()
         If IsConnectedByLAN Then LAN_Disconnect()
         Me.Close()
@@ -1680,7 +1678,7 @@ Public Class EPC_User_Interface
             Me.Cursor = Cursors.WaitCursor
             D2XX_Unit_NET.Sleep(200)
             If IsConnectedByUSB Then
-                WriteRegister(3, 1)
+                WriteRegister(RegModuleReset, 1)
                 USB_Disconnect()
                 Me.Cursor = Cursors.WaitCursor
                 D2XX_Unit_NET.Sleep(3000)
@@ -1688,7 +1686,7 @@ Public Class EPC_User_Interface
             End If
 
             If IsConnectedByLAN Then
-                WriteRegister(3, 1)
+                WriteRegister(RegModuleReset, 1)
                 LAN_Disconnect()
                 Me.Cursor = Cursors.WaitCursor
                 D2XX_Unit_NET.Sleep(5000)

@@ -119,7 +119,7 @@ Public Class JobTests
              End Sub)
         Assert.True(Until(Function() Addresses.Select(AddressOf Unit.Read).SequenceEqual({2, 0, 250, 300, 9, 6, 40, 50, 2})))
         ' Reads that fail over LAN change no setting in the window.
-        Dim Link As Net.Sockets.Socket = GetType(EPC_User_Interface).GetField("TcPSocket", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main)
+        Dim Link As Net.Sockets.Socket = GetType(EPC_User_Interface).GetField("TcpSocket", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main)
         Link.Close()
         Threading.Thread.Sleep(1000)
         Assert.True(OnUi(Function() Main.NumericUpDownControlGain.Value = 250 AndAlso Main.NumericUpDownErrorSignalDelay.Value = 40))
