@@ -1843,7 +1843,7 @@ Public Class EPC_User_Interface
     Public GUI_Harmonics_Selection234 As Integer = 1
     Public GUI_BNC_Output_Enable As Integer = 0
     Public GUI_Harmonics_Weightcontrol As Integer = 0
-    Public GUI_Harmonics_Weighconstraints As Integer = 5
+    Public GUI_Harmonics_Weightconstraints As Integer = 5
     Public GUI_Harmonics_WeightGain As Integer = 8
     Public GUI_Harmonics_Ext_Weight0 As Integer = 21845
     Public GUI_Harmonics_Ext_Weight1 As Integer = 21845

@@ -1,6 +1,5 @@
 Public Class HarmonicsDetectionForm
 
-    Dim Str As String = ""
     Dim ST0 As Single
     Dim ST1 As Single
     Dim ST2 As Single
@@ -31,20 +30,12 @@ Public Class HarmonicsDetectionForm
         ' Setting the index raises SelectedIndexChanged when it differs, which flags a change and
         ' rewrites the weight boxes. The stored weights must be loaded after this, or the
         ' rewritten text would remain. An index outside 0 to 5 throws here.
-        ComboBox_Weight_Constraint.SelectedIndex = EPC_User_Interface.GUI_Harmonics_Weighconstraints
+        ComboBox_Weight_Constraint.SelectedIndex = EPC_User_Interface.GUI_Harmonics_Weightconstraints
 
-        Str = ""
         ' 22151 / 65536 displays as 0.338.
-        Str = Str.Insert(0, Format(EPC_User_Interface.GUI_Harmonics_Ext_Weight0 / 65536.0, "0.000"))
-        TextBoxWeight0.Text = Str
-
-        Str = ""
-        Str = Str.Insert(0, Format(EPC_User_Interface.GUI_Harmonics_Ext_Weight1 / 65536.0, "0.000"))
-        TextBoxWeight1.Text = Str
-
-        Str = ""
-        Str = Str.Insert(0, Format(EPC_User_Interface.GUI_Harmonics_Ext_Weight2 / 65536.0, "0.000"))
-        TextBoxWeight2.Text = Str
+        TextBoxWeight0.Text = Format(EPC_User_Interface.GUI_Harmonics_Ext_Weight0 / 65536.0, "0.000")
+        TextBoxWeight1.Text = Format(EPC_User_Interface.GUI_Harmonics_Ext_Weight1 / 65536.0, "0.000")
+        TextBoxWeight2.Text = Format(EPC_User_Interface.GUI_Harmonics_Ext_Weight2 / 65536.0, "0.000")
 
     End Sub
 
@@ -97,7 +88,7 @@ Public Class HarmonicsDetectionForm
 
     Private Sub ComboBox_Weight_Constraint_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles ComboBox_Weight_Constraint.SelectedIndexChanged
         EPC_User_Interface.GUI_Harmonics_Value_Has_Changed = True
-        EPC_User_Interface.GUI_Harmonics_Weighconstraints = ComboBox_Weight_Constraint.SelectedIndex
+        EPC_User_Interface.GUI_Harmonics_Weightconstraints = ComboBox_Weight_Constraint.SelectedIndex
         Update_External_Weight_Boxes()
     End Sub
 
@@ -129,22 +120,10 @@ Public Class HarmonicsDetectionForm
     End Sub
     Private Sub Update_External_Weight_Boxes()
 
-        Dim StemporW0 As String
-        Dim StemporW1 As String
-        Dim StemporW2 As String
-
-        StemporW0 = TextBoxWeight0.Text
         ' Val reads only a point as the decimal separator, so a typed comma is converted first.
-        StemporW0 = Replace(StemporW0, ",", ".")
-        ST0 = Val(StemporW0)
-
-        StemporW1 = TextBoxWeight1.Text
-        StemporW1 = Replace(StemporW1, ",", ".")
-        ST1 = Val(StemporW1)
-
-        StemporW2 = TextBoxWeight2.Text
-        StemporW2 = Replace(StemporW2, ",", ".")
-        ST2 = Val(StemporW2)
+        ST0 = Val(Replace(TextBoxWeight0.Text, ",", "."))
+        ST1 = Val(Replace(TextBoxWeight1.Text, ",", "."))
+        ST2 = Val(Replace(TextBoxWeight2.Text, ",", "."))
 
         ' Normalizes first!
         Dim SW As Single
@@ -160,30 +139,22 @@ Public Class HarmonicsDetectionForm
         ' index 2 gives 0.331 for both outer weights. Index 5 ("none") matches no branch and keeps
         ' the normalized values.
         Dim Sr As Single = (ST0 + ST2) / 4
-        If EPC_User_Interface.GUI_Harmonics_Weighconstraints = 0 Then
+        If EPC_User_Interface.GUI_Harmonics_Weightconstraints = 0 Then
             ST0 = 0 : ST2 = 4 * Sr
-        ElseIf EPC_User_Interface.GUI_Harmonics_Weighconstraints = 1 Then
+        ElseIf EPC_User_Interface.GUI_Harmonics_Weightconstraints = 1 Then
             ST0 = Sr : ST2 = 3 * Sr
-        ElseIf EPC_User_Interface.GUI_Harmonics_Weighconstraints = 2 Then
+        ElseIf EPC_User_Interface.GUI_Harmonics_Weightconstraints = 2 Then
             ST0 = 2 * Sr : ST2 = 2 * Sr
-        ElseIf EPC_User_Interface.GUI_Harmonics_Weighconstraints = 3 Then
+        ElseIf EPC_User_Interface.GUI_Harmonics_Weightconstraints = 3 Then
             ST0 = 3 * Sr : ST2 = Sr
-        ElseIf EPC_User_Interface.GUI_Harmonics_Weighconstraints = 4 Then
+        ElseIf EPC_User_Interface.GUI_Harmonics_Weightconstraints = 4 Then
             ST0 = 4 * Sr : ST2 = 0
         End If
 
 
-        Str = ""
-        Str = Str.Insert(0, Format(ST0, "0.000"))
-        TextBoxWeight0.Text = Str
-
-        Str = ""
-        Str = Str.Insert(0, Format(ST1, "0.000"))
-        TextBoxWeight1.Text = Str
-
-        Str = ""
-        Str = Str.Insert(0, Format(ST2, "0.000"))
-        TextBoxWeight2.Text = Str
+        TextBoxWeight0.Text = Format(ST0, "0.000")
+        TextBoxWeight1.Text = Format(ST1, "0.000")
+        TextBoxWeight2.Text = Format(ST2, "0.000")
 
     End Sub
 
