@@ -977,14 +977,11 @@ Public Class EPC_User_Interface
     End Sub
 
     Private Sub BGW_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BGW.RunWorkerCompleted
-        Dim TickString As String = " %"
-
         ' Feedback is 15-bit: 16384 gives a 280 px bar and "050.0 %". Readings of 32768 and above
         ' leave the display unchanged.
         If Feedback_Sample < 32768 Then
             IntensBarPanel.Width = Math.Max(0, Math.Round(Feedback_Sample * 560 / 32768))
-            TickString = TickString.Insert(0, Format((CDbl(Feedback_Sample) / 32768) * 100, "000.0"))
-            FeedbackSignalPercentage.Text = TickString
+            FeedbackSignalPercentage.Text = Format((Feedback_Sample / 32768) * 100, "000.0") & " %"
             FeedbackSignalValue.Text = Format(Feedback_Sample, "(0)")
         End If
 
@@ -992,12 +989,12 @@ Public Class EPC_User_Interface
         ' ignored.
         If PhotoCurrent1 < 4096 Then
             PanelPhotoCurr1.Width = Math.Max(0, Math.Round(PhotoCurrent1 * 140 / 4096))
-            LabelPhotoCurrent1.Text = CType(PhotoCurrent1, UInt32)
+            LabelPhotoCurrent1.Text = PhotoCurrent1
         End If
 
         If PhotoCurrent2 < 4096 Then
             PanelPhotoCurr2.Width = Math.Max(0, Math.Round(PhotoCurrent2 * 140 / 4096))
-            LabelPhotoCurrent2.Text = CType(PhotoCurrent2, UInt32)
+            LabelPhotoCurrent2.Text = PhotoCurrent2
         End If
 
         ' Bit 0 is the on/off state. The check box writes 3 or 2, so bit 1 is set either way.
@@ -1042,24 +1039,14 @@ Public Class EPC_User_Interface
 
         If HarmonicsDetectionFormStatus = 1 Then
             If Bessel_Feedback_Sample < 32768 Then
-                TickString = " %"
                 HarmonicsDetectionForm.IntensBarPanel.Width = (((Bessel_Feedback_Sample) / 32768) * 540)
-                TickString = TickString.Insert(0, Format((CDbl(Bessel_Feedback_Sample) / 32768) * 100, "000.0"))
-                HarmonicsDetectionForm.LabelHarmonicsFeedbackSignalPercentage.Text = TickString
+                HarmonicsDetectionForm.LabelHarmonicsFeedbackSignalPercentage.Text = Format((Bessel_Feedback_Sample / 32768) * 100, "000.0") & " %"
             End If
 
-            TickString = ""
             ' Shown as a fraction of 32768: 16384 displays as "0.500".
-            TickString = TickString.Insert(0, Format((CDbl(GUI_Harmonics_Prelest1) / 32768), "0.000"))
-            HarmonicsDetectionForm.Label_Prelest1.Text = TickString
-
-            TickString = ""
-            TickString = TickString.Insert(0, Format((CDbl(GUI_Harmonics_Prelest2) / 32768), "0.000"))
-            HarmonicsDetectionForm.Label_Prelest2.Text = TickString
-
-            TickString = ""
-            TickString = TickString.Insert(0, Format((CDbl(GUI_Harmonics_Prelest3) / 32768), "0.000"))
-            HarmonicsDetectionForm.Label_Prelest3.Text = TickString
+            HarmonicsDetectionForm.Label_Prelest1.Text = Format(GUI_Harmonics_Prelest1 / 32768, "0.000")
+            HarmonicsDetectionForm.Label_Prelest2.Text = Format(GUI_Harmonics_Prelest2 / 32768, "0.000")
+            HarmonicsDetectionForm.Label_Prelest3.Text = Format(GUI_Harmonics_Prelest3 / 32768, "0.000")
         End If
     End Sub
 
@@ -1615,8 +1602,7 @@ Public Class EPC_User_Interface
 
             ReadRegister(FileAddr, FileData)
 
-            File_Content = File_Content.Insert(File_Content.Length, Format(FileData, "00000"))
-            File_Content = File_Content.Insert(File_Content.Length, vbCrLf)
+            File_Content &= Format(FileData, "00000") & vbCrLf
         Next
 
         My.Computer.FileSystem.WriteAllText(System_Filename, File_Content, False)
@@ -1728,8 +1714,7 @@ Public Class EPC_User_Interface
                 WriteRegister(HistogramAddrReg, FileAddr + &H8000)
                 ReadRegister(HistogramDataReg, FileData)
                 HistogramDataArray(FileAddr) += FileData * 2 ^ 32
-                File_Content = File_Content.Insert(File_Content.Length, Format(HistogramDataArray(FileAddr), "00000000000000"))
-                File_Content = File_Content.Insert(File_Content.Length, vbCrLf)
+                File_Content &= Format(HistogramDataArray(FileAddr), "00000000000000") & vbCrLf
             Next
         Else
             Dim D1(1023) As Integer
@@ -1745,8 +1730,7 @@ Public Class EPC_User_Interface
 
             For FileAddr = 0 To 1023
                 HistogramDataArray(FileAddr) = D1(FileAddr) + D2(FileAddr) * 2 ^ 16 + D3(FileAddr) * 2 ^ 32
-                File_Content = File_Content.Insert(File_Content.Length, Format(HistogramDataArray(FileAddr), "00000000000000"))
-                File_Content = File_Content.Insert(File_Content.Length, vbCrLf)
+                File_Content &= Format(HistogramDataArray(FileAddr), "00000000000000") & vbCrLf
                 Progress = Math.Round(FileAddr / (1023) * 100)
                 Progress_Current = FileAddr + 1
             Next
