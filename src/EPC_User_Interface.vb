@@ -134,7 +134,7 @@ Public Class EPC_User_Interface
     Public WriteLANSettings As Boolean = False
 
     Private Sub EPC_User_InterfaceLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim Dev_Is_Open As Integer
+        Dim NumberOfDevices As Integer
         Dim TmpStr As String
 
 
@@ -154,7 +154,7 @@ Public Class EPC_User_Interface
         Load_Status = "Get number of devices..."
         Application.DoEvents()
 
-        D2XX_Unit_NET.FT_Status = D2XX_Unit_NET.FT_GetNumberOfDevices(Dev_Is_Open, COMString, Int32.MinValue)
+        D2XX_Unit_NET.FT_Status = D2XX_Unit_NET.FT_GetNumberOfDevices(NumberOfDevices, COMString, Int32.MinValue)
 
         If (D2XX_Unit_NET.FT_Status = D2XX_Unit_NET.FT_OK) Then
             Load_Status = "Looking for compatible devices..."
@@ -162,7 +162,7 @@ Public Class EPC_User_Interface
             ' Index 0 is a placeholder. Selecting it closes USB without opening anything.
             ComPortsBox.Items.Add("Please select device...")
 
-            For Count = 1 To Dev_Is_Open
+            For Count = 1 To NumberOfDevices
                 TmpStr = Space(64)
                 D2XX_Unit_NET.FT_Status = D2XX_Unit_NET.FT_GetDeviceString(Count - 1, TmpStr, &H40000002)
 
@@ -379,15 +379,15 @@ Public Class EPC_User_Interface
 
     Private Sub BGW_Init_DoWork(sender As Object, e As DoWorkEventArgs) Handles BGW_Init.DoWork
         Dim ReceivedData As UInt16
-        Dim ReceivedData32 As UInt32
-        Dim ReceivedData32a As UInt32
-        Dim ReceivedData4 As UInt16
+        Dim ReceivedHighWord As UInt32
+        Dim ReceivedLowWord As UInt32
+        Dim ReceivedHarmonicsData As UInt16
         Module_Type = ""
 
         ' Registers 111 down to 96 are each prepended as two characters, high byte first, so the
         ' final string is in register order. A register value of &H4142 contributes "AB".
-        For LocalForLoopCounter = 0 To 15
-            ReadRegister(RegModuleType + 15 - LocalForLoopCounter, ReceivedData)
+        For i = 0 To 15
+            ReadRegister(RegModuleType + 15 - i, ReceivedData)
             Module_Type = Module_Type.Insert(0, Chr(ReceivedData And &HFF))
             Module_Type = Module_Type.Insert(0, Chr(ReceivedData >> 8 And &HFF))
         Next
@@ -409,27 +409,27 @@ Public Class EPC_User_Interface
         Firmware_Version_String = Firmware_Version_String.Insert(0, "Firmware Version: ")
 
         ' Two 16-bit registers are joined high word first: 1 and 2 give 65538.
-        ReadRegister(RegLiNbO3Device, ReceivedData32)
-        ReadRegister(RegLiNbO3Device + 1, ReceivedData32a)
-        LiNbO3_Device = ((ReceivedData32 << 16) + ReceivedData32a)
+        ReadRegister(RegLiNbO3Device, ReceivedHighWord)
+        ReadRegister(RegLiNbO3Device + 1, ReceivedLowWord)
+        LiNbO3_Device = ((ReceivedHighWord << 16) + ReceivedLowWord)
         LiNbO3_Device = LiNbO3_Device.Insert(0, "Device ")
 
         'Harmonics detection controls.
-        ReadRegister(RegHarmonicsDetectionEnable, ReceivedData4)
+        ReadRegister(RegHarmonicsDetectionEnable, ReceivedHarmonicsData)
         ' Values below 8 use only the three flag bits and are taken to mean harmonics detection is
         ' present. Bit 0 is detection enable, bit 1 BNC output and bit 2 harmonic selection.
-        If ReceivedData4 < 8 Then
+        If ReceivedHarmonicsData < 8 Then
             Harmonics_Detection_Possible = 1
-            GUI_Harmonics_Detection_Enable = ReceivedData4 And 1
-            GUI_BNC_Output_Enable = (ReceivedData4 >> 1) And 1
-            GUI_Harmonics_Selection234 = (ReceivedData4 >> 2) And 1
+            GUI_Harmonics_Detection_Enable = ReceivedHarmonicsData And 1
+            GUI_BNC_Output_Enable = (ReceivedHarmonicsData >> 1) And 1
+            GUI_Harmonics_Selection234 = (ReceivedHarmonicsData >> 2) And 1
 
-            ReadRegister(RegHarmonicsExtWeight0, ReceivedData4)
-            GUI_Harmonics_Ext_Weight0 = ReceivedData4
-            ReadRegister(RegHarmonicsExtWeight1, ReceivedData4)
-            GUI_Harmonics_Ext_Weight1 = ReceivedData4
-            ReadRegister(RegHarmonicsExtWeight2, ReceivedData4)
-            GUI_Harmonics_Ext_Weight2 = ReceivedData4
+            ReadRegister(RegHarmonicsExtWeight0, ReceivedHarmonicsData)
+            GUI_Harmonics_Ext_Weight0 = ReceivedHarmonicsData
+            ReadRegister(RegHarmonicsExtWeight1, ReceivedHarmonicsData)
+            GUI_Harmonics_Ext_Weight1 = ReceivedHarmonicsData
+            ReadRegister(RegHarmonicsExtWeight2, ReceivedHarmonicsData)
+            GUI_Harmonics_Ext_Weight2 = ReceivedHarmonicsData
         End If
 
         'Read capabilities.
@@ -1097,7 +1097,7 @@ Public Class EPC_User_Interface
         Dim i As Integer
 
         For i = 1 To BytesReceived \ 2
-            OutputArray(i - 1) = CType(ReceivedBytes((i - 1) * 2) * 256 + ReceivedBytes((i - 1) * 2 + 1), Integer)
+            OutputArray(i - 1) = ReceivedBytes((i - 1) * 2) * 256 + ReceivedBytes((i - 1) * 2 + 1)
         Next
 
         If BytesReceived > 0 Then
@@ -1145,7 +1145,7 @@ Public Class EPC_User_Interface
         Dim OutputArray((BytesReceived \ 2) - 1) As UInt32
 
         For i = 1 To BytesReceived \ 2
-            OutputArray(i - 1) = CType(ReceivedBytes((i - 1) * 2) * 256 + ReceivedBytes((i - 1) * 2 + 1), UInt32)
+            OutputArray(i - 1) = ReceivedBytes((i - 1) * 2) * 256 + ReceivedBytes((i - 1) * 2 + 1)
         Next
 
         RegData = OutputArray
@@ -1323,12 +1323,12 @@ Public Class EPC_User_Interface
         Dim cmdstr As String
         Dim RegAddrChar(4) As Char
         Dim BytesReceived As Integer
-        Dim begin As Char = "Y"
+        Dim CommandChar As Char = "Y"
         Dim RATimeOutCounter As Integer = 0
         Dim WaitCounter As Integer
         Dim BytesInBuffer As Integer
         Dim DeviceReply() As Byte
-        Dim Num_Words_Received() As UInt16
+        Dim Words_Received() As UInt16
         Dim Num_Bytes_Received As Integer
         Dim ReadData_Offset As Integer
         Dim ExitFlag As Boolean
@@ -1342,7 +1342,7 @@ Public Class EPC_User_Interface
             cmdstr = String.Format("{0:X4}", CLng(RegAddr))
             RegAddrChar = cmdstr.ToCharArray
 
-            cmdstr = begin & "000" & RegAddrChar(0) & RegAddrChar(1) & RegAddrChar(2) & RegAddrChar(3) & vbCr
+            cmdstr = CommandChar & "000" & RegAddrChar(0) & RegAddrChar(1) & RegAddrChar(2) & RegAddrChar(3) & vbCr
 
             Status = D2XX_Unit_NET.FT_Write_String(D2XX_Unit_NET.FT_Handle, cmdstr, 9, BytesReceived)
             D2XX_Unit_NET.Sleep(1)
@@ -1350,7 +1350,7 @@ Public Class EPC_User_Interface
             cmdstr = String.Format("{0:X4}", CLng(RegStart))
             RegAddrChar = cmdstr.ToCharArray
 
-            cmdstr = begin & "001" & RegAddrChar(0) & RegAddrChar(1) & RegAddrChar(2) & RegAddrChar(3) & vbCr
+            cmdstr = CommandChar & "001" & RegAddrChar(0) & RegAddrChar(1) & RegAddrChar(2) & RegAddrChar(3) & vbCr
 
             If Status = 0 Then
                 Status = D2XX_Unit_NET.FT_Write_String(D2XX_Unit_NET.FT_Handle, cmdstr, 9, BytesReceived)
@@ -1361,7 +1361,7 @@ Public Class EPC_User_Interface
             cmdstr = String.Format("{0:X4}", CLng(RegStop))
             RegAddrChar = cmdstr.ToCharArray
 
-            cmdstr = begin & "002" & RegAddrChar(0) & RegAddrChar(1) & RegAddrChar(2) & RegAddrChar(3) & vbCr
+            cmdstr = CommandChar & "002" & RegAddrChar(0) & RegAddrChar(1) & RegAddrChar(2) & RegAddrChar(3) & vbCr
             If Status = 0 Then
                 Status = D2XX_Unit_NET.FT_Write_String(D2XX_Unit_NET.FT_Handle, cmdstr, 9, BytesReceived)
 
@@ -1370,7 +1370,7 @@ Public Class EPC_User_Interface
             'changeDataAddr_register:
             cmdstr = String.Format("{0:X4}", CLng(RegData))
             RegAddrChar = cmdstr.ToCharArray
-            cmdstr = begin & "003" & RegAddrChar(0) & RegAddrChar(1) & RegAddrChar(2) & RegAddrChar(3) & vbCr
+            cmdstr = CommandChar & "003" & RegAddrChar(0) & RegAddrChar(1) & RegAddrChar(2) & RegAddrChar(3) & vbCr
 
             If Status = 0 Then
                 Status = D2XX_Unit_NET.FT_Write_String(D2XX_Unit_NET.FT_Handle, cmdstr, 9, BytesReceived)
@@ -1379,7 +1379,7 @@ Public Class EPC_User_Interface
             WaitCounter = 0
             ExitFlag = False
             ReDim DeviceReply(100)
-            ReDim Num_Words_Received(1024)
+            ReDim Words_Received(1024)
             BytesInBuffer = 0
             ReadData_Offset = 0
             BytesPerRegister = 2
@@ -1421,13 +1421,13 @@ Public Class EPC_User_Interface
                         ' The word buffer starts at 1025 entries and is grown only when more words
                         ' than that are waiting.
                         If NumReads > 1024 Then
-                            Array.Resize(Num_Words_Received, NumReads)
+                            Array.Resize(Words_Received, NumReads)
                         End If
 
-                        Status = D2XX_Unit_NET.FT_Read_Words(D2XX_Unit_NET.FT_Handle, Num_Words_Received, BytesInBuffer, Num_Bytes_Received)
+                        Status = D2XX_Unit_NET.FT_Read_Words(D2XX_Unit_NET.FT_Handle, Words_Received, BytesInBuffer, Num_Bytes_Received)
 
                         If Status = 0 Then
-                            Array.Copy(Num_Words_Received, 0, BurstArr, ReadData_Offset, NumReads)
+                            Array.Copy(Words_Received, 0, BurstArr, ReadData_Offset, NumReads)
 
                             ReadData_Offset = ReadData_Offset + NumReads
                             BytesInBuffer = BytesInBuffer - (2 * Num_Bytes_Received)
@@ -1497,7 +1497,6 @@ Public Class EPC_User_Interface
     ''' each stay within 0..65535, since each byte is taken with &gt;&gt; 8 and Mod 256.
     ''' </summary>
     Public Function WriteRegisterLAN(ByVal RegAddr, ByVal RegData) As Integer
-        Dim ReceivedBytes(1023) As Byte
         Dim CommandBytes() As Byte = New Byte() {87, RegAddr >> 8, RegAddr Mod 256, CInt(RegData) >> 8, RegData Mod 256}
         TcpSocket.Send(CommandBytes)
         Return 1
