@@ -316,13 +316,8 @@ Public Class EPC_User_Interface
 
         TcpSocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
         Dim Address As IPAddress = Nothing
-        If Not IPAddress.TryParse(IP_Address, Address) Then
-            MsgBox("TCP Connection to " + IP_Address + " failed.")
-            Exit Function
-        End If
-        Dim RemoteEP As New IPEndPoint(Address, 5025)
         Me.Cursor = Cursors.WaitCursor
-        If TcpSocket.BeginConnect(RemoteEP, Nothing, Nothing).AsyncWaitHandle.WaitOne(2000, False) = False Then
+        If Not IPAddress.TryParse(IP_Address, Address) OrElse TcpSocket.BeginConnect(New IPEndPoint(Address, 5025), Nothing, Nothing).AsyncWaitHandle.WaitOne(2000, False) = False Then
             Me.Cursor = Cursors.Default
             MsgBox("TCP Connection to " + IP_Address + " failed.")
             Exit Function
